@@ -1,0 +1,351 @@
+Imports System.Xml.Serialization
+Imports System.IO
+Imports System.Text
+
+''' <summary>
+''' Invoice create/modify/storno/annul
+''' </summary>
+<Serializable()>
+<XmlType(Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api")>
+<System.CodeDom.Compiler.GeneratedCode("xsd", "4.0.30319.33440")>
+Public Enum OperationType
+
+    ''' <remarks/>
+    CREATE
+
+    ''' <remarks/>
+    MODIFY
+
+    ''' <remarks/>
+    STORNO
+
+    ''' <remarks/>
+    ANNUL
+End Enum
+
+''' <summary>
+''' Serialized under the QueryInvoiceStatusRequest root element in the API namespace, so the
+''' class name never appears in the XML that is sent.
+''' </summary>
+<Serializable()>
+<XmlRoot(ElementName:="QueryInvoiceStatusRequest", Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api", IsNullable:=False)>
+<XmlType(AnonymousType:=True, Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api"),
+XmlInclude(GetType(QueryInvoiceStatusRequest))>
+Public Class SzlaQueryInvoiceStatus
+    Inherits QueryInvoiceStatusRequest
+    Implements NavInterface
+
+    Private rsbyte As Byte()
+    Private xmldata As String
+    Private _response As String = String.Empty
+    Private _errorresponse As String = String.Empty
+
+    ''' <summary>
+    ''' Kept out of the serialized request. Setting it parses the reply into InvoiceStatus at
+    ''' once, so a malformed reply throws from the setter.
+    ''' </summary>
+    <XmlIgnore>
+    Public Property response As String
+        Get
+            Return _response
+        End Get
+        Set(value As String)
+            ' The field is stored before parsing because SetResponseObject reads the reply
+            ' back through the property.
+            _response = value
+            SetResponseObject()
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Kept out of the serialized request. Setting it fills GeneralError only when the text is
+    ''' an XML document.
+    ''' </summary>
+    <XmlIgnore>
+    Public Property errorresponse As String
+        Get
+            Return _errorresponse
+        End Get
+        Set(value As String)
+            _errorresponse = value
+            SetErrorObject()
+        End Set
+    End Property
+
+    Public InvoiceStatus As QueryInvoiceStatusResponse
+    Public GeneralError As GeneralErrorResponse
+
+    ''' <summary>
+    ''' CreateEmptyObject must run first, because the Utils calls below fill in the header and
+    ''' user objects it creates.
+    ''' </summary>
+    Public Sub New()
+        CreateEmptyObject()
+        Utils.SetHeader(MyBase.header)
+        Utils.SetSoftware(MyBase.software)
+        Utils.SetUser(MyBase.user, MyBase.header)
+    End Sub
+
+    Private Sub CreateEmptyObject() Implements NavInterface.CreateEmptyObject
+        Me.header = New BasicHeaderType()
+        Me.user = New UserHeaderType()
+        Utils.utcDate = DateTime.UtcNow
+    End Sub
+
+    Public Sub SetTransactionID(transactionid As String)
+        Me.transactionId = transactionid
+    End Sub
+
+    ''' <summary>
+    ''' Create xml content from object - debug helper 
+    ''' </summary>
+    ''' <returns>xml string</returns>
+    Public Function GenXML() As String
+        Dim xmlString As String
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(SzlaQueryInvoiceStatus))
+        Using textWriter As StringWriter = New StringWriterWithEncoding(Encoding.UTF8)
+            ser.Serialize(textWriter, Me)
+            xmlString = textWriter.ToString()
+        End Using
+        Return xmlString
+    End Function
+
+    ''' <summary>
+    ''' Exactly one of response or errorresponse is set per call. An empty reply is routed to
+    ''' the error path.
+    ''' </summary>
+    Public Sub Send(xmldata As String)
+        Dim arg As SendRequestEventArgs = New SendRequestEventArgs()
+        arg.uri = "queryInvoiceStatus"
+        arg.xmldata = xmldata
+        Utils.Send(arg)
+
+        If Not String.IsNullOrEmpty(arg.response) Then
+            Me.response = arg.response
+        Else
+            Me.errorresponse = arg.errorresponse
+        End If
+    End Sub
+
+    Private Sub SetResponseObject()
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(QueryInvoiceStatusResponse))
+        Using xmldata As TextReader = New StringReader(Me.response)
+            InvoiceStatus = CType(ser.Deserialize(xmldata), QueryInvoiceStatusResponse)
+        End Using
+        ' The returned list is discarded here, so callers call getProcessingResult again to
+        ' obtain it.
+        getProcessingResult()
+    End Sub
+
+    Private Sub SetErrorObject()
+        ' The check ignores case. Plain-text errors leave GeneralError unchanged, possibly
+        ' Nothing.
+        If errorresponse.ToLower().Contains("<?xml") Then
+            Dim ser As XmlSerializer = New XmlSerializer(GetType(GeneralErrorResponse))
+            Using xmldata As TextReader = New StringReader(Me.errorresponse)
+                GeneralError = CType(ser.Deserialize(xmldata), GeneralErrorResponse)
+            End Using
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Call only after an XML error reply has been parsed, since GeneralError is otherwise
+    ''' Nothing.
+    ''' </summary>
+    Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        Return GeneralError.technicalValidationMessages.ToArray()
+    End Function
+
+    'Xml feldolgozásának eredményét
+    Public Function GetProcessingresultsXml() As String
+        ' The reply must contain <processingResults>, or IndexOf yields -1 and Substring
+        ' throws.
+        Dim resultstring As String = Me.response.Substring(Me.response.IndexOf("<processingResults>"))
+        ' 20 is the length of "</processingResults>", so the closing tag is kept in the
+        ' returned text.
+        resultstring = Left(resultstring, resultstring.IndexOf("</processingResults>") + 20)
+        Return resultstring
+    End Function
+
+    ''' <summary>
+    ''' Returns Nothing when the reply has no processing results. Otherwise every processing
+    ''' result yields at least one row.
+    ''' </summary>
+    Public Function getProcessingResult() As List(Of SzlaQueryInvoiceStatus.StatusResultType)
+        If InvoiceStatus.processingResults Is Nothing Then
+            Return Nothing
+        End If
+        Dim resultList As List(Of SzlaQueryInvoiceStatus.StatusResultType) = New List(Of SzlaQueryInvoiceStatus.StatusResultType)()
+        Dim item As SzlaQueryInvoiceStatus.StatusResultType
+
+        Dim invoicenumber As String
+        Dim xmlRequest As String
+        Dim xmlbyte As Byte()
+#Region "BusinessCheck"
+
+        ' The invoice number comes from the UTF-8 decoded original request, and only the first
+        ' <invoiceNumber> element counts.
+        For Each prt As ProcessingResultType In InvoiceStatus.processingResults
+            xmlbyte = prt.originalRequest
+            If xmlbyte IsNot Nothing Then
+                xmlRequest = System.Text.Encoding.UTF8.GetString(xmlbyte)
+                If xmlRequest.Contains("<invoiceNumber>") Then
+                    ' 15 is the length of "<invoiceNumber>". For example,
+                    ' "<invoiceNumber>A-1</invoiceNumber>" gives "A-1".
+                    invoicenumber = xmlRequest.Substring(xmlRequest.IndexOf("<invoiceNumber>") + 15)
+                    invoicenumber = Left(invoicenumber, invoicenumber.IndexOf("</invoiceNumber>"))
+                Else
+                    ' Without the tag, the whole decoded request is used as the invoice
+                    ' number.
+                    invoicenumber = xmlRequest
+                End If
+            Else
+                invoicenumber = ""
+            End If
+
+            ' Business messages take precedence: when they are present, technical messages of
+            ' the same result are not listed.
+            If prt.businessValidationMessages IsNot Nothing Then
+                For Each bv As BusinessValidationResultType In prt.businessValidationMessages
+                    item = New SzlaQueryInvoiceStatus.StatusResultType("BUSINESS")
+
+                    item.index = prt.index
+                    item.invoiceStatus = prt.invoiceStatus
+                    item.validationResultCode = bv.validationResultCode
+                    item.validationResult = [Enum].GetName(GetType(BusinessResultCodeType), bv.validationResultCode)
+
+                    item.validationErrorCode = bv.validationErrorCode
+                    item.message = bv.message
+                    item.invoiceNumber = invoicenumber
+                    resultList.Add(item)
+                Next
+            ElseIf prt.technicalValidationMessages IsNot Nothing Then
+                For Each bv As TechnicalValidationResultType In prt.technicalValidationMessages
+                    item = New SzlaQueryInvoiceStatus.StatusResultType("TECHNICAL")
+
+                    item.index = prt.index
+                    item.invoiceStatus = prt.invoiceStatus
+
+                    ' The technical code is shifted down by one to express it as a
+                    ' BusinessResultCodeType, so this depends on the ordering of both enums.
+                    item.validationResultCode = CType(CInt(bv.validationResultCode) - 1, BusinessResultCodeType)
+                    item.validationResult = [Enum].GetName(GetType(BusinessResultCodeType), CInt(bv.validationResultCode) - 1)
+
+                    item.validationErrorCode = bv.validationErrorCode
+                    item.message = bv.message
+                    item.invoiceNumber = invoicenumber
+                    resultList.Add(item)
+
+                Next
+            Else
+                ' A result without any messages still yields one row, with no message type and
+                ' the code ERROR.
+                item = New SzlaQueryInvoiceStatus.StatusResultType(Nothing)
+                item.index = prt.index
+                item.invoiceStatus = prt.invoiceStatus
+                item.validationResultCode = BusinessResultCodeType.ERROR
+                item.validationResult = Nothing
+                item.validationErrorCode = Nothing
+                item.message = Nothing
+                item.invoiceNumber = invoicenumber
+                resultList.Add(item)
+            End If
+        Next
+#End Region
+        Return resultList
+    End Function
+
+    ''' <summary>
+    ''' Throws when getProcessingResult returns Nothing, that is, when the reply has no
+    ''' processing results.
+    ''' </summary>
+    Public Function getProcessingResultArray() As StatusResultType()
+        Return getProcessingResult().ToArray()
+    End Function
+
+    Public Class StatusResultType
+        Public Sub New(messageType As String)
+            Me.messageTypeField = messageType
+        End Sub
+        Private invoiceNumberField As String = String.Empty
+        Private indexField As Integer
+        Private invoiceStatusField As InvoiceStatusType
+        Private messageTypeField As String
+        Private validationResultField As String
+        Private validationResultCodeField As BusinessResultCodeType
+        Private validationErrorCodeField As String
+        Private messageField As String
+
+        Public Property invoiceNumber As String
+            Get
+                Return Me.invoiceNumberField
+            End Get
+            Set(value As String)
+                Me.invoiceNumberField = value
+            End Set
+        End Property
+
+        Public Property index As Integer
+            Get
+                Return Me.indexField
+            End Get
+            Set(value As Integer)
+                Me.indexField = value
+            End Set
+        End Property
+
+        Public Property invoiceStatus As InvoiceStatusType
+            Get
+                Return Me.invoiceStatusField
+            End Get
+            Set(value As InvoiceStatusType)
+                Me.invoiceStatusField = value
+            End Set
+        End Property
+
+        Public Property messageType As String
+            Get
+                Return Me.messageTypeField
+            End Get
+            Set(value As String)
+                Me.messageTypeField = value
+            End Set
+        End Property
+
+        Public Property validationResult As String
+            Get
+                Return Me.validationResultField
+            End Get
+            Set(value As String)
+                Me.validationResultField = value
+            End Set
+        End Property
+
+        Public Property validationResultCode As BusinessResultCodeType
+            Get
+                Return Me.validationResultCodeField
+            End Get
+            Set(value As BusinessResultCodeType)
+                Me.validationResultCodeField = value
+            End Set
+        End Property
+
+        Public Property validationErrorCode As String
+            Get
+                Return Me.validationErrorCodeField
+            End Get
+            Set(value As String)
+                Me.validationErrorCodeField = value
+            End Set
+        End Property
+
+        Public Property message As String
+            Get
+                Return Me.messageField
+            End Get
+            Set(value As String)
+                Me.messageField = value
+            End Set
+        End Property
+    End Class
+End Class
