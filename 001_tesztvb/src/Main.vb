@@ -254,7 +254,7 @@ Public Class Main
             Dim response As XDocument = XDocument.Parse(SzlaTaxpayerQueryRequest.response)
             RichTextBox2.Text = response.ToString
             Me.textBox2.Text = SzlaTaxpayerQueryRequest.TaxPayer.result.message
-            If True Then
+            If SzlaTaxpayerQueryRequest.isValidTaxpayer Then
                 MessageBox.Show("Érvényes adószám")
                 Me.DataGridView1.DataSource = SzlaTaxpayerQueryRequest.getTaxPayerAddressArray
             Else
@@ -266,7 +266,7 @@ Public Class Main
     End Sub
 
     Private Sub QueryInvoiceadata()
-        Dim SzlaInvoiceDataQueryRequest As New SzlaQueryInvoiceDataRequest
+        Dim SzlaInvoiceDataQueryRequest As New SzlaQueryInvoiceRequest
         ' ----- INICIALIZÁLÁS
         If simpleQuery Then
             SzlaInvoiceDataQueryRequest.SetQuery()
@@ -335,7 +335,7 @@ Public Class Main
     End Class
     ''' <summary>
     ''' The request is late-bound, so any request class passed in must expose errorresponse,
-    ''' GeneralError, getSchemaValidationMessages and GeneralExceptionError. If errorresponse is not
+    ''' GeneralError, getTechnicalValidationMessages and GeneralExceptionError or GeneralException. If errorresponse is not
     ''' parseable XML, Parse throws before the grid is touched.
     ''' </summary>
     Private Sub WriteErrorResponse(request As Object)
@@ -347,8 +347,8 @@ Public Class Main
         ' alone gives one row. GeneralExceptionError gives one row. Otherwise a single generic row
         ' is shown.
         If Not request.GeneralError Is Nothing Then
-            If Not request.GeneralError.schemaValidationMessages Is Nothing Then
-                validationmsgs = request.getSchemaValidationMessages()
+            If Not request.GeneralError.technicalValidationMessages Is Nothing Then
+                validationmsgs = request.getTechnicalValidationMessages()
                 For Each validationmsg As TechnicalValidationResultType In validationmsgs
                     errorList.Add(New ErrorMessages With {.funcCode = request.GeneralError.result.funcCode, .errorCode = request.GeneralError.result.errorCode, .message = request.GeneralError.result.message, .validationResultCode = validationmsg.validationResultCode, .validationResult = [Enum].GetName(GetType(BusinessResultCodeType), validationmsg.validationResultCode), .validationmessage = validationmsg.message})
                 Next
@@ -356,8 +356,9 @@ Public Class Main
                 errorList.Add(New ErrorMessages With {.funcCode = request.GeneralError.result.funcCode, .errorCode = request.GeneralError.result.errorCode, .message = request.GeneralError.result.message})
             End If
         Else
-            If Not request.generalexceptionerror Is Nothing Then
-                errorList.Add(New ErrorMessages With {.funcCode = request.GeneralExceptionError.funcCode, .errorCode = request.GeneralExceptionError.errorCode, .message = request.GeneralExceptionError.message})
+            Dim exceptionError As GeneralExceptionResponse = If(request.GetType().GetField("GeneralExceptionError") Is Nothing, request.GeneralException, request.GeneralExceptionError)
+            If Not exceptionError Is Nothing Then
+                errorList.Add(New ErrorMessages With {.funcCode = exceptionError.funcCode, .errorCode = exceptionError.errorCode, .message = exceptionError.message})
             Else
                 errorList.Add(New ErrorMessages With {.errorCode = "", .message = "Hiba"})
             End If

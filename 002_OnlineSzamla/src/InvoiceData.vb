@@ -29,7 +29,7 @@ Public Class InvoiceData
         Dim iv As New InvoiceType
         iv.invoiceHead = New InvoiceHeadType
         iv.invoiceSummary = New SummaryType
-        iv.productFeeSummary = New List(Of ProductFeeSummaryType).ToArray
+        iv.productFeeSummary = New List(Of ProductFeeSummaryType)().ToArray
 
         If operation <> ManageInvoiceOperationType.CREATE Then
             iv.invoiceReference = New InvoiceReferenceType

@@ -21,7 +21,7 @@ Public Class SzlaQueryTaxpayer
     ''' XmlIgnore keeps the reply text out of the serialized request.
     ''' </summary>
     <Xml.Serialization.XmlIgnore()>
-    Public Property response As String Implements NavInterface.response
+    Public Property response As String
         Get
             Return _response
         End Get
@@ -34,7 +34,7 @@ Public Class SzlaQueryTaxpayer
     End Property
 
     <Xml.Serialization.XmlIgnore()>
-    Public Property errorresponse As String Implements NavInterface.errorresponse
+    Public Property errorresponse As String
         Get
             Return _errorresponse
         End Get
@@ -89,7 +89,7 @@ Public Class SzlaQueryTaxpayer
         Utils.utcDate = DateTime.UtcNow
     End Sub
 
-    Function GenXML() As String Implements NavInterface.GenXML
+    Function GenXML() As String
         Dim x As New Xml.Serialization.XmlSerializer(Me.GetType)
 
         ' XmlSerializer writes the writer's Encoding into the XML declaration. A plain
@@ -105,7 +105,7 @@ Public Class SzlaQueryTaxpayer
         Me.taxNumber = taxNumber
     End Sub
 
-    Sub Send(xmldata As String) Implements NavInterface.Send
+    Sub Send(xmldata As String)
 
         Dim sndReq As New SendRequestEventArgs
         sndReq.uri = "queryTaxpayer"
@@ -272,7 +272,9 @@ Public Class SzlaQueryTaxpayer
     Public Function getTaxPayerAddressArray() As DetailedAddressType()
         Dim results As New List(Of DetailedAddressType)
 
-        results.Add(New DetailedAddressType)
+        If TaxPayer.taxpayerData IsNot Nothing AndAlso TaxPayer.taxpayerData.taxpayerAddressList IsNot Nothing Then
+            results.AddRange(TaxPayer.taxpayerData.taxpayerAddressList.Select(Function(item) item.taxpayerAddress))
+        End If
 
         Return results.ToArray
     End Function
@@ -312,7 +314,7 @@ Public Class SzlaQueryTransactionList
     Public GeneralException As GeneralExceptionResponse
 
     <Xml.Serialization.XmlIgnore()>
-    Public Property response As String Implements NavInterface.response
+    Public Property response As String
         Get
             Return _response
         End Get
@@ -323,7 +325,7 @@ Public Class SzlaQueryTransactionList
     End Property
 
     <Xml.Serialization.XmlIgnore()>
-    Public Property errorresponse As String Implements NavInterface.errorresponse
+    Public Property errorresponse As String
         Get
             Return _errorresponse
         End Get
@@ -368,7 +370,7 @@ Public Class SzlaQueryTransactionList
     Public Sub SetTransactionID(transactionid As String)
 
     End Sub
-    Function GenXML() As String Implements NavInterface.GenXML
+    Function GenXML() As String
         ' The serializer is built for this concrete type so that its XmlRoot names the request
         ' element.
         Dim x As New Xml.Serialization.XmlSerializer(GetType(SzlaQueryTransactionList))
@@ -380,7 +382,7 @@ Public Class SzlaQueryTransactionList
 
     End Function
 
-    Sub Send(xmldata As String) Implements NavInterface.Send
+    Sub Send(xmldata As String)
 
         Dim sndReq As New SendRequestEventArgs
         sndReq.uri = "queryTransactionList"
@@ -536,7 +538,7 @@ Public Class SzlaQueryTransactionStatus
     Public GeneralException As GeneralExceptionResponse
 
     <Xml.Serialization.XmlIgnore()>
-    Public Property response As String Implements NavInterface.response
+    Public Property response As String
         Get
             Return _response
         End Get
@@ -547,7 +549,7 @@ Public Class SzlaQueryTransactionStatus
     End Property
 
     <Xml.Serialization.XmlIgnore()>
-    Public Property errorresponse As String Implements NavInterface.errorresponse
+    Public Property errorresponse As String
         Get
             Return _errorresponse
         End Get
@@ -578,7 +580,7 @@ Public Class SzlaQueryTransactionStatus
         Me.transactionId = transactionid
     End Sub
 
-    Function GenXML() As String Implements NavInterface.GenXML
+    Function GenXML() As String
         Dim x As New Xml.Serialization.XmlSerializer(GetType(SzlaQueryTransactionStatus))
 
         Using stwriter As New StringWriterWithEncoding(System.Text.Encoding.UTF8)
@@ -588,7 +590,7 @@ Public Class SzlaQueryTransactionStatus
 
     End Function
 
-    Sub Send(xmldata As String) Implements NavInterface.Send
+    Sub Send(xmldata As String)
 
         Dim sndReq As New SendRequestEventArgs
         sndReq.uri = "queryTransactionStatus"

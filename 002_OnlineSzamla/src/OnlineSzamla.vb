@@ -349,3 +349,159 @@ Public Class SzlaQueryInvoiceStatus
         End Property
     End Class
 End Class
+
+''' <summary>
+''' The 1.0 invoice query: an invoice by number and page, with its modifications when
+''' requestAllModification is set. Serialized under the QueryInvoiceRequest root element.
+''' </summary>
+<Serializable()>
+<XmlRoot(ElementName:="QueryInvoiceRequest", Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api", IsNullable:=False)>
+<XmlType(AnonymousType:=True, Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api")>
+Public Class SzlaQueryInvoiceRequest
+    Inherits BasicRequestType
+    Implements NavInterface
+
+    Private _response As String = String.Empty
+    Private _errorresponse As String = String.Empty
+
+    Public Property page As Integer
+    Public Property invoiceQuery As InvoiceQueryType
+
+    <XmlIgnore>
+    Public Property response As String
+        Get
+            Return _response
+        End Get
+        Set(value As String)
+            _response = value
+            SetResponseObject()
+        End Set
+    End Property
+
+    <XmlIgnore>
+    Public Property errorresponse As String
+        Get
+            Return _errorresponse
+        End Get
+        Set(value As String)
+            _errorresponse = value
+            SetErrorObject()
+        End Set
+    End Property
+
+    Public QueryResponse As QueryInvoiceResponse
+    Public queryResults As InvoiceQueryResultListType
+    ''' <summary>
+    ''' The audit data of the page's first invoice.
+    ''' </summary>
+    Public auditData As AuditDataType
+    Public GeneralError As GeneralErrorResponse
+    Public GeneralExceptionError As GeneralExceptionResponse
+
+    Public ReadOnly Property currentPage As Integer
+        Get
+            Return queryResults.currentPage
+        End Get
+    End Property
+
+    Public ReadOnly Property availablePage As Integer
+        Get
+            Return queryResults.availablePage
+        End Get
+    End Property
+
+    Public Sub New()
+        CreateEmptyObject()
+        Utils.SetHeader(MyBase.header)
+        Utils.SetSoftware(MyBase.software)
+        Utils.SetUser(MyBase.user, MyBase.header)
+    End Sub
+
+    Private Sub CreateEmptyObject() Implements NavInterface.CreateEmptyObject
+        Me.header = New BasicHeaderType()
+        Me.user = New UserHeaderType()
+        Utils.utcDate = DateTime.UtcNow
+    End Sub
+
+    ''' <summary>
+    ''' Creates the empty query object; the caller fills it in before GenXML.
+    ''' </summary>
+    Public Sub SetQuery()
+        invoiceQuery = New InvoiceQueryType()
+    End Sub
+
+    ''' <summary>
+    ''' The invoice query has no parameters beyond its query object.
+    ''' </summary>
+    Public Sub SetParams()
+        SetQuery()
+    End Sub
+
+    Public Function GenXML() As String
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(SzlaQueryInvoiceRequest))
+        Using textWriter As StringWriter = New StringWriterWithEncoding(Encoding.UTF8)
+            ser.Serialize(textWriter, Me)
+            Return textWriter.ToString()
+        End Using
+    End Function
+
+    Public Sub Send(xmldata As String)
+        Dim arg As SendRequestEventArgs = New SendRequestEventArgs()
+        arg.uri = "queryInvoice"
+        arg.xmldata = xmldata
+        Utils.Send(arg)
+
+        If Not String.IsNullOrEmpty(arg.response) Then
+            Me.response = arg.response
+        Else
+            Me.errorresponse = arg.errorresponse
+        End If
+    End Sub
+
+    Private Sub SetResponseObject()
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(QueryInvoiceResponse))
+        Using xmldata As TextReader = New StringReader(Me.response)
+            QueryResponse = CType(ser.Deserialize(xmldata), QueryInvoiceResponse)
+        End Using
+        queryResults = QueryResponse.queryResults
+        If queryResults IsNot Nothing AndAlso queryResults.queryResult IsNot Nothing Then
+            auditData = queryResults.queryResult(0).invoiceResult.auditData
+        End If
+    End Sub
+
+    Private Sub SetErrorObject()
+        If errorresponse.ToLower().Contains("<?xml") Then
+            If errorresponse.ToLower().Contains("<generalexception") Then
+                Dim ser As XmlSerializer = New XmlSerializer(GetType(GeneralExceptionResponse))
+                Using xmldata As TextReader = New StringReader(Me.errorresponse)
+                    GeneralExceptionError = CType(ser.Deserialize(xmldata), GeneralExceptionResponse)
+                End Using
+            Else
+                Dim ser As XmlSerializer = New XmlSerializer(GetType(GeneralErrorResponse))
+                Using xmldata As TextReader = New StringReader(Me.errorresponse)
+                    GeneralError = CType(ser.Deserialize(xmldata), GeneralErrorResponse)
+                End Using
+            End If
+        End If
+    End Sub
+
+    Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        Return GeneralError.technicalValidationMessages.ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The digests of the page's invoices.
+    ''' </summary>
+    Public Function getDigestList() As InvoiceDigestType()
+        Return queryResults.queryResult.Where(Function(r) r.invoiceDigestList IsNot Nothing).SelectMany(Function(r) r.invoiceDigestList).ToArray()
+    End Function
+End Class
+
+<Serializable()>
+<XmlRoot(ElementName:="QueryInvoiceResponse", Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api", IsNullable:=False)>
+<XmlType(AnonymousType:=True, Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api")>
+Public Class QueryInvoiceResponse
+    Inherits BasicResponseType
+
+    Public Property queryResults As InvoiceQueryResultListType
+End Class

@@ -132,7 +132,7 @@ Public Class SzlaManageAnnulmentRequest
 		io.annulmentOperation = ManageAnnulmentOperationType.ANNUL
            aops.Add(io)
 	End Sub
-       Public Function GenXML() As String Implements NavInterface.GenXML
+       Public Function GenXML() As String
            Signature()
            Dim xmlS As XmlSerializer = New XmlSerializer(Me.GetType)
            Using sw As StringWriter = New StringWriterWithEncoding(System.Text.Encoding.UTF8)
@@ -141,7 +141,7 @@ Public Class SzlaManageAnnulmentRequest
            End Using
        End Function
 
-       Public Sub Signature() Implements NavInterface.Signature
+       Public Sub Signature()
            Dim uh As UserHeaderType = MyBase.user
            ' The signature input is requestId, then the UTC time as yyyyMMddHHmmss, then signKey.
            ' For each operation, the SHA3-512 hash of "ANNUL" plus the base64 of its bytes is
@@ -155,7 +155,7 @@ Public Class SzlaManageAnnulmentRequest
            uh.requestSignature = CalculateSHA3(basesignature, SHA3Bitsize.SHA512)
            uh = Nothing
        End Sub
-       Public Sub Send(ByVal xmldata As String) Implements NavInterface.Send
+       Public Sub Send(ByVal xmldata As String)
            Dim ea As SendRequestEventArgs = New SendRequestEventArgs
            ea.uri = "manageAnnulment"
            ea.xmldata = xmldata
@@ -168,7 +168,7 @@ Public Class SzlaManageAnnulmentRequest
            End If
 
        End Sub
-       Public Function getTechnicalValidationMessages() As TechnicalValidationResultType() Implements NavInterface.getTechnicalValidationMessages
+       Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
            ' This is valid only after an XML error body has been parsed into GeneralError.
            Return GeneralError.technicalValidationMessages.ToArray
        End Function

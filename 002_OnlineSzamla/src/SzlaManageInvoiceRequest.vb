@@ -129,7 +129,7 @@ Imports OnlineSzamla.SHA3.SHA3
            io.invoiceData = Encoding.UTF8.GetBytes(xmlstring)
            ivops.Add(io)
        End Sub
-       Public Function GenXML() As String Implements NavInterface.GenXML
+       Public Function GenXML() As String
            Signature()
            Dim xmlS As XmlSerializer = New XmlSerializer(Me.GetType)
            Using sw As StringWriter = New StringWriterWithEncoding(System.Text.Encoding.UTF8)
@@ -138,7 +138,7 @@ Imports OnlineSzamla.SHA3.SHA3
            End Using
        End Function
 
-       Public Sub Signature() Implements NavInterface.Signature
+       Public Sub Signature()
            Dim uh As UserHeaderType = MyBase.user
            Dim basesignature As String = MyBase.header.requestId & Utils.utcDate.ToString("yyyyMMddHHmmss") & Utils.signKey
            ' At least one Add method must run before GenXML, since ivoplist.invoiceOperation is
@@ -157,7 +157,7 @@ Imports OnlineSzamla.SHA3.SHA3
            uh = Nothing
        End Sub
 
-       Public Sub Send(ByVal xmldata As String) Implements NavInterface.Send
+       Public Sub Send(ByVal xmldata As String)
            Dim ea As SendRequestEventArgs = New SendRequestEventArgs
            ea.uri = "manageInvoice"
            ea.xmldata = xmldata
@@ -197,7 +197,7 @@ Imports OnlineSzamla.SHA3.SHA3
            End If
        End Sub
 
-       Public Function getTechnicalValidationMessages() As TechnicalValidationResultType() Implements NavInterface.getTechnicalValidationMessages
+       Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
            ' This is valid only after an XML error body has been parsed into GeneralError.
            Return GeneralError.technicalValidationMessages.ToArray
        End Function

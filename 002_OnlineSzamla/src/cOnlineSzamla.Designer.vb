@@ -423,6 +423,7 @@ End Class
   System.Xml.Serialization.XmlRootAttribute(Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api", IsNullable:=false)>  _
 Public Class QueryInvoiceStatusRequest
     Inherits BasicRequestType
+    Implements System.ComponentModel.INotifyPropertyChanged
     
     Private transactionIdField As String
     
@@ -448,6 +449,12 @@ Public Class QueryInvoiceStatusRequest
             Me.RaisePropertyChanged("returnOriginalRequest")
         End Set
     End Property
+    
+    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+    
+    Protected Sub RaisePropertyChanged(ByVal propertyName As String)
+        RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
+    End Sub
 End Class
 
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.0.30319.33440"),  _
@@ -458,6 +465,7 @@ End Class
   System.Xml.Serialization.XmlRootAttribute(Namespace:="http://schemas.nav.gov.hu/OSA/1.0/api", IsNullable:=false)>  _
 Public Class QueryInvoiceStatusResponse
     Inherits BasicResponseType
+    Implements System.ComponentModel.INotifyPropertyChanged
     
     Private processingResultsField() As OnlineSzamla.ProcessingResultType
     
@@ -471,6 +479,12 @@ Public Class QueryInvoiceStatusResponse
             Me.RaisePropertyChanged("processingResults")
         End Set
     End Property
+    
+    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+    
+    Protected Sub RaisePropertyChanged(ByVal propertyName As String)
+        RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
+    End Sub
 End Class
 
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.0.30319.33440"),  _
