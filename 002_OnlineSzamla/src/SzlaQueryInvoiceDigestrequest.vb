@@ -174,9 +174,9 @@ Public Class SzlaQueryInvoiceDigestrequest
             If row.Item("param").ToString.ToLower.Contains("additional") Then
                 If Me.invoiceQueryParams.additionalQueryParams Is Nothing Then Me.invoiceQueryParams.additionalQueryParams = New AdditionalQueryParamsType
                 Dim paramstring As String = "invoiceQueryParams." & row.Item("param").ToString.Trim.Replace("/", ".")
-                ' Any value containing a dot is taken as "EnumType.Member" and converted. The
-                ' converted text is written back into the row, so a second SetParams call sees
-                ' it without the dot.
+                ' A value of the form "EnumType.Member" is converted, other text with a dot is
+                ' kept. The converted text is written back into the row, so a second SetParams
+                ' call sees it without the dot.
                 If row.Item("value").ToString.Contains(".") Then
                     row.Item("value") = ParseEnumValue(row.Item("value").ToString)
                 End If
@@ -282,14 +282,15 @@ Public Class SzlaQueryInvoiceDigestrequest
     End Sub
 
     ''' <summary>
-    ''' The text is split at the first dot. The part before it must name an enum in the
-    ''' OnlineSzamla namespace of this assembly.
+    ''' The text is split at the first dot. When the part before it names no enum in the
+    ''' OnlineSzamla namespace of this assembly, the text is returned unchanged.
     ''' </summary>
     Private Function ParseEnumValue(Enums As String) As String
         Dim EnumCategory As String = Left(Enums, Enums.IndexOf("."))
         Dim EnumValue As String = Enums.Substring(Enums.IndexOf(".") + 1)
         Dim t As Assembly = Assembly.GetExecutingAssembly()
         Dim en As Type = t.GetType("OnlineSzamla." & EnumCategory)
+        If en Is Nothing OrElse Not en.IsEnum Then Return Enums
         Return CStr(System.Enum.Parse(en, EnumValue))
     End Function
 
@@ -334,6 +335,7 @@ Public Class SzlaQueryInvoiceDigestrequest
             ' If the reply has no digest result, DigestResult keeps the previous page's value.
             If queryResults.invoiceDigestResult IsNot Nothing Then
                 DigestResult = queryResults.invoiceDigestResult
+                digestList = DigestResult.invoiceDigest
             End If
         End Using
     End Sub

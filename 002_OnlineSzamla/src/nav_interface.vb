@@ -101,6 +101,8 @@ Public Class SzlaQueryInvoiceChainDigestRequest
           Date.UtcNow
     End Sub
     Public Sub SetQuery()
+        ' This creates an empty chain query. The caller fills it in before GenXML.
+        invoiceChainQuery = New InvoiceChainQueryType()
     End Sub
     Public Sub SetParams()
     End Sub
@@ -469,9 +471,10 @@ Public Class SzlaQueryInvoiceDataRequest
     Private Sub SetResponseObject()
         Dim deserializer As New XmlSerializer(GetType(QueryInvoiceDataResponse))
         Using textReader As TextReader = New StringReader(Me.response)
-            ' Only InvoiceData is filled here. invoiceResult is taken from it later, in
-            ' getInvoiceResultDelimited.
+            ' InvoiceData and its audit data are filled here. invoiceResult is taken from it
+            ' later, in getInvoiceResultDelimited.
             InvoiceData = DirectCast(deserializer.Deserialize(textReader), QueryInvoiceDataResponse)
+            If InvoiceData.invoiceDataResult IsNot Nothing Then auditData = InvoiceData.invoiceDataResult.auditData
         End Using
     End Sub
     Private Sub SetErrorObject()
@@ -547,7 +550,7 @@ Public Class SzlaQueryInvoiceDataRequest
                 Sb.Append(.auditData.transactionId & delimiter)
                 Sb.Append(.auditData.index & delimiter)
                 Sb.Append(.auditData.batchIndex & delimiter)
-                Sb.Append(CInt(.auditData.originalRequestVersion))
+                Sb.Append(CInt(.auditData.originalRequestVersion) & delimiter)
                 Sb.AppendLine(.compressedContentIndicator)
 
             End With
