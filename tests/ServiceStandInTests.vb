@@ -368,4 +368,85 @@ Public Class ServiceStandInTests
         Assert.Equal({"ABORTED", "ORIGINAL_INVOICE_NOT_FOUND"}, {modification.invoiceStatus.ToString(), modification.validationErrorCode})
     End Sub
 
+    ''' <summary>
+    ''' The Main window's service tabs, each button clicked as a user would, against the stand-in.
+    ''' </summary>
+    <Fact>
+    Public Sub MainWindowTabsCallTheServiceAndShowItsErrorsInTheGrid()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(IO.Path.Combine(folder, "MAIN-1.xml"), Invoice("MAIN-1"))
+        Using main As New teszt_vb.Main
+            main.Show()
+            ' What OK in Beállítások loads through Initparams in place of Main_Load's placeholders.
+            SignIn("teszt1", "Teszt1-jelszo", "12345678", "ab-1234-5678-cdef-90ab-cdef12345678")
+            Dim find As Func(Of String, Control) = Function(name) main.Controls.Find(name, True)(0)
+            Dim click As Action(Of String) =
+                Sub(name)
+                    Dim page As Control = find(name).Parent
+                    While Not TypeOf page Is TabPage
+                        page = page.Parent
+                    End While
+                    CType(find("tabControl1"), TabControl).SelectedTab = CType(page, TabPage)
+                    CType(find(name), Button).PerformClick()
+                End Sub
+            Dim grid As DataGridView = CType(find("DataGridView1"), DataGridView)
+            Dim cell As Func(Of Integer, String, String) = Function(row, column) Convert.ToString(grid.Rows(row).Cells(column).Value)
+            ' Answers the taxpayer query's message box.
+            Dim closer As New Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot main).ToList().ForEach(Sub(f) f.Close())
+            closer.Start()
+
+            click("button3")
+            Assert.Contains("<TokenExchangeRequest", find("RichTextBox1").Text)
+            Assert.Contains("<encodedExchangeToken>", find("RichTextBox2").Text)
+            Assert.NotEmpty(cell(0, "Name"))
+
+            find("textBox1").Text = IO.Path.Combine(folder, "MAIN-1.xml")
+            click("button1")
+            IO.File.Delete(IO.Path.Combine(folder, "MAIN-1.xml"))
+            IO.File.WriteAllText(IO.Path.Combine(folder, "MAIN-2_MODIFY.xml"), Invoice("MAIN-2", "MAIN-1"))
+            CType(find("RadioButton2"), RadioButton).Checked = True
+            find("textBox1").Text = folder
+            click("button1")
+            Assert.Contains("<invoiceOperation>MODIFY</invoiceOperation>", find("RichTextBox1").Text)
+            Dim transactionId As String = cell(0, "Name")
+            Assert.Contains("<transactionId>" & transactionId & "</transactionId>", find("RichTextBox2").Text)
+
+            find("textBox2").Text = transactionId
+            CType(find("OriginalRequestcheckBox"), CheckBox).Checked = True
+            click("button2")
+            Assert.Equal({"MAIN-2", "DONE"}, {cell(0, "invoiceNumber"), cell(0, "invoiceStatus")})
+            Assert.Contains("<originalRequest", find("RichTextBox2").Text)
+
+            find("textBox4").Text = "12345678"
+            click("button4")
+            Assert.Equal({"Budapest", "Szeged"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("city").Value)))
+            find("textBox4").Text = "11111111"
+            click("button4")
+            Assert.Null(grid.DataSource)
+
+            find("TextBox3").Text = "MAIN-1"
+            CType(find("CheckBox1"), CheckBox).Checked = True
+            click("button5")
+            Assert.Equal({"1", "2"}, {find("TextBox5").Text, find("TextBox6").Text})
+            Assert.Equal("MAIN-1", cell(0, "invoiceNumber"))
+            Assert.Contains("<invoiceNumber>MAIN-1</invoiceNumber>", IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetTempPath(), "szamla.xml")))
+            CType(find("auditDataRadioButton"), RadioButton).Checked = True
+            CType(find("NumericUpDown1"), NumericUpDown).Value = 2
+            click("button5")
+            Assert.Equal({"teszt1", transactionId}, {cell(0, "Name"), cell(2, "Name")})
+
+            find("textBox2").Text = "NINCS"
+            click("button2")
+            Assert.Equal("INVALID_TRANSACTION_ID", cell(0, "errorCode"))
+            find("textBox4").Text = "1234567"
+            click("button4")
+            Assert.Equal({"INVALID_REQUEST", "ERROR"}, {cell(0, "errorCode"), cell(0, "validationResult")})
+            Utils.password = "rossz"
+            click("button3")
+            Assert.Equal("INVALID_SECURITY_USER", cell(0, "errorCode"))
+            closer.Dispose()
+        End Using
+    End Sub
 End Class

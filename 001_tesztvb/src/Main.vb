@@ -349,8 +349,9 @@ Public Class Main
         If Not request.GeneralError Is Nothing Then
             If Not request.GeneralError.technicalValidationMessages Is Nothing Then
                 validationmsgs = request.getTechnicalValidationMessages()
+                ' The technical code is shifted down by one onto BusinessResultCodeType, as in the status classes.
                 For Each validationmsg As TechnicalValidationResultType In validationmsgs
-                    errorList.Add(New ErrorMessages With {.funcCode = request.GeneralError.result.funcCode, .errorCode = request.GeneralError.result.errorCode, .message = request.GeneralError.result.message, .validationResultCode = validationmsg.validationResultCode, .validationResult = [Enum].GetName(GetType(BusinessResultCodeType), validationmsg.validationResultCode), .validationmessage = validationmsg.message})
+                    errorList.Add(New ErrorMessages With {.funcCode = request.GeneralError.result.funcCode, .errorCode = request.GeneralError.result.errorCode, .message = request.GeneralError.result.message, .validationResultCode = validationmsg.validationResultCode - 1, .validationResult = [Enum].GetName(GetType(BusinessResultCodeType), validationmsg.validationResultCode - 1), .validationmessage = validationmsg.message})
                 Next
             Else
                 errorList.Add(New ErrorMessages With {.funcCode = request.GeneralError.result.funcCode, .errorCode = request.GeneralError.result.errorCode, .message = request.GeneralError.result.message})

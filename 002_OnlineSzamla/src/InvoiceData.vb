@@ -102,7 +102,10 @@ Public Class InvoiceData
         an.annulmentReference = ds.Tables(0).Rows(0)("csorszam")
         an.annulmentTimestamp = Utils.utcDate.ToString("s") & ".000Z"
         an.annulmentReason = "Technikai hiba XML generálásnál"
-        Return GenXML()
+        Using sw As StringWriter = New StringWriterWithEncoding(System.Text.Encoding.UTF8)
+            Call New XmlSerializer(GetType(InvoiceAnnulmentType)).Serialize(sw, an)
+            Return sw.ToString
+        End Using
     End Function
 
     ''' <summary>

@@ -214,7 +214,8 @@ End Class
  System.CodeDom.Compiler.GeneratedCode("xsd", "4.0.30319.33440"),
  System.Diagnostics.DebuggerStepThrough(),
  System.ComponentModel.DesignerCategory("code"),
- XmlType([Namespace]:="http://schemas.nav.gov.hu/OSA/2.0/data")>
+ XmlType([Namespace]:="http://schemas.nav.gov.hu/OSA/2.0/data"),
+ XmlRoot("InvoiceAnnulment", [Namespace]:="http://schemas.nav.gov.hu/OSA/2.0/data", IsNullable:=False)>
 Public Class InvoiceAnnulmentType
     Public Property annulmentReference As String
     Public Property annulmentTimestamp As String

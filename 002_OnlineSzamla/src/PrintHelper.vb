@@ -43,7 +43,7 @@ Public Class PrintHelper
                 Dim line As KeyValuePair(Of Integer, TreeNode) = lines(nextLine)
                 Dim color As Color = If(line.Value.ForeColor.IsEmpty, Color.Black, line.Value.ForeColor)
                 Using brush As New SolidBrush(color)
-                    e.Graphics.DrawString(line.Value.Text, If(line.Value.NodeFont, textFont), brush, e.MarginBounds.Left + line.Key * 20, y)
+                    e.Graphics.DrawString(line.Value.Text, If(line.Value.NodeFont, line.Value.TreeView.Font), brush, e.MarginBounds.Left + line.Key * 20, y)
                 End Using
                 y += textFont.GetHeight(e.Graphics)
                 nextLine += 1

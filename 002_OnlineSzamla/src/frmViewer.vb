@@ -96,7 +96,7 @@ Public Class frmViewer
         Dim tNode As TreeNode
         Dim xNodeList As Xml.XmlNodeList
         Dim nNode As Integer
-        If xmlNode.HasChildNodes Then
+        If xmlNode.HasChildNodes OrElse TypeOf xmlNode Is Xml.XmlElement Then
             xNodeList = xmlNode.ChildNodes
             For nNode = 0 To xNodeList.Count - 1
                 xNode = xmlNode.ChildNodes(nNode)
@@ -109,8 +109,7 @@ Public Class frmViewer
             Next
         Else
             With treeNode.Parent
-                ' The parent receives the leaf's OuterXml, so an empty element <X/> appears as " :
-                ' <X />" on its parent.
+                ' The parent receives the text leaf's OuterXml; an empty element keeps its own node.
                 .Text &= " : " & xmlNode.OuterXml.Trim
             End With
             treeNode.Remove()
@@ -267,8 +266,7 @@ Public Class frmViewer
             If elem.MinOccurs = 0 Then newnode.NodeFont = New Drawing.Font(TreeView1.Font, FontStyle.Regular)
             If Not color.IsEmpty Then newnode.ForeColor = color
 
-            ' An explicitly written maxOccurs, even "1", marks the node as repeatable with "[]".
-            If Not elem.MaxOccursString Is Nothing Then
+            If elem.MaxOccurs > 1 Then
                 newnode.Text &= "[]"
             End If
             treenode.Nodes.Add(newnode)
@@ -288,9 +286,9 @@ Public Class frmViewer
             Dim restriction As XmlSchemaSimpleTypeRestriction = CType(simplenode.Content, XmlSchemaSimpleTypeRestriction)
 
             If Not restriction Is Nothing Then
-                ' Built-in types restrict anySimpleType, so the element's datatype class name is
-                ' shown instead, with its leading "Datatype_" removed.
-                If restriction.BaseTypeName.Name = "anySimpleType" Then
+                ' A built-in type shows its own datatype class name, with its leading "Datatype_"
+                ' removed.
+                If restriction.BaseTypeName.Name = "anySimpleType" OrElse simplenode.QualifiedName.Namespace = XmlSchema.Namespace Then
                     newnode.ToolTipText &= "[" & elem.ElementType.GetType.Name.Replace("Datatype_", "") & "]"
 
                 Else
@@ -309,7 +307,7 @@ Public Class frmViewer
             If elem.MinOccurs = 0 Then newnode.NodeFont = New Drawing.Font(TreeView1.Font, FontStyle.Regular)
             If Not color.IsEmpty Then newnode.ForeColor = color
 
-            If Not elem.MaxOccursString Is Nothing Then
+            If elem.MaxOccurs > 1 Then
                 newnode.Text &= "[]"
             End If
 
@@ -528,7 +526,7 @@ Public Class frmViewer
     End Sub
     Private Sub NodeTörlésToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NodeTörlésToolStripMenuItem.Click
         If TreeView1.SelectedNode Is Nothing Then Exit Sub
-        TreeView1.Nodes.Remove(TreeView1.SelectedNode)
+        TreeView1.SelectedNode.Remove()
     End Sub
     Private Sub SzótárGenerálásToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SzótárGenerálásToolStripMenuItem.Click
         If dt.Rows.Count > 0 Then
@@ -560,7 +558,7 @@ Public Class frmViewer
             'Ha idáig van kijelölve a fa (pl a longlines elem nem kell a nodepath-be.)
             If nodepath.IndexOf(" : ") > 0 Then
                 ' This drops the value text that addTreeNode added after " : ".
-                nodepath = Strings.Left(nodepath, nodepath.IndexOf(" : ") + 1)
+                nodepath = Strings.Left(nodepath, nodepath.IndexOf(" : "))
             End If
 
             ' Repeated XML elements give the same path and yield one row.
