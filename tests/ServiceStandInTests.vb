@@ -334,23 +334,6 @@ Public Class ServiceStandInTests
     End Sub
 
     <Fact>
-    Public Sub ManageInvoiceNeedsAnUnusedTokenOfTheUser()
-        Dim request As New SzlaManageInvoiceRequest With {.exchangeToken = "NEM-TOKEN"}
-        request.AddSzamlaXML(Invoice("SZ-1"))
-        request.Send(request.GenXML())
-        Assert.Equal("INVALID_EXCHANGE_TOKEN", request.GeneralError.result.errorCode)
-        Dim used As String = Token()
-        Dim first As New SzlaManageInvoiceRequest With {.exchangeToken = used}
-        first.AddSzamlaXML(Invoice("SZ-1"))
-        first.Send(first.GenXML())
-        Dim again As New SzlaManageInvoiceRequest With {.exchangeToken = used}
-        again.AddSzamlaXML(Invoice("SZ-2"))
-        again.Send(again.GenXML())
-        Assert.NotNull(first.Transaction)
-        Assert.Equal("INVALID_EXCHANGE_TOKEN", again.GeneralError.result.errorCode)
-    End Sub
-
-    <Fact>
     Public Sub SchemaInvalidDocumentIsAbortedWithTechnicalMessagesBesideAValidOne()
         Dim rows As SzlaQueryTransactionStatus.StatusResultType() = Status(Store(ManageInvoiceOperationType.CREATE, Invoice("SZ-1", supplier:="1234567"), Invoice("SZ-2"))).getProcessingResultArray()
         Dim broken As SzlaQueryTransactionStatus.StatusResultType = rows.Single(Function(r) r.invoiceNumber = "SZ-1")

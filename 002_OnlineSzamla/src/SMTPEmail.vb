@@ -75,10 +75,18 @@ Public Class SMTPEmail
     End Sub
 
     ''' <summary>
-    ''' Sends the message, then lets go of the attached files.
+    ''' Sends the message, then lets go of the attached files, also when sending fails. Mono's
+    ''' MailMessage.Dispose leaves the attachments' files open, so each attachment is disposed itself:
+    ''' otherwise the next status query could not rewrite request.xml.
     ''' </summary>
     Public Sub Send()
-        smtp.Send(message)
-        message.Dispose()
+        Try
+            smtp.Send(message)
+        Finally
+            For Each attachment As Attachment In message.Attachments
+                attachment.Dispose()
+            Next
+            message.Dispose()
+        End Try
     End Sub
 End Class
