@@ -99,11 +99,11 @@ Public Class LocalJobsTests
 
     <Fact>
     Public Sub ThirdPartyCheckPrintsWhatTheConfiguredToolSays()
-        Dim settings As New AppSettings With {.testToolUsing = True, .testToolPath = "xmllint", .testToolCommand = "--noout --schema {1} {0}", .testXSDpath = xsdFile}
+        Dim settings As New AppSettings With {.testToolUsing = True, .testToolPath = "xmllint", .testToolCommand = "--noout --schema ""{1}"" ""{0}""", .testXSDpath = xsdFile}
         settings.Save()
         Utils.Initparams()
         Assert.True(Utils.testToolUsing)
-        Assert.Contains("validates", Utils.XsdXmlValidate(WriteTemp("valid.xml", ValidInvoice), Utils.XSDFilePath))
+        Assert.Contains("validates", Utils.XsdXmlValidate(WriteTemp("valid invoice.xml", ValidInvoice), Utils.XSDFilePath))
         Assert.Contains("fails to validate", Utils.XsdXmlValidate(WriteTemp("invalid.xml", InvalidInvoice), Utils.XSDFilePath))
     End Sub
 

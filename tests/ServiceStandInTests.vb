@@ -231,7 +231,9 @@ Public Class ServiceStandInTests
         Assert.Equal({1, 1}, {query.currentPage, query.availablePage})
         Assert.Equal("SZ-2", query.getDigestListArray().Single().invoiceNumber)
         Assert.Same(query.getDigestListArray(), query.digestList)
-        Assert.Contains("SZ-2;CREATE;NORMAL;", query.getDigestListDelimited())
+        Dim lines As String() = query.getDigestListDelimited(True, "|").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal({21, 21}, lines.Select(Function(line) line.Split("|"c).Length))
+        Assert.StartsWith("SZ-2|CREATE|NORMAL|", lines(1))
     End Sub
 
     <Fact>
@@ -290,7 +292,10 @@ Public Class ServiceStandInTests
         query.Send(query.GenXML())
         Assert.Contains("<invoiceNumber>SZ-1</invoiceNumber>", query.invoiceXML)
         Assert.Equal(transactionId, query.auditData.transactionId)
-        Dim row As String() = query.getInvoiceResultDelimited().Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)(1).Split(";"c)
+        Dim lines As String() = query.getInvoiceResultDelimited(True, "|").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal({"insdate", "compressedContentIndicator"}, {lines(0).Split("|"c).First(), lines(0).Split("|"c).Last()})
+        Assert.Equal({lines(1)}, query.getInvoiceResultDelimited(False, "|").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries))
+        Dim row As String() = lines(1).Split("|"c)
         Assert.Equal({"teszt1", transactionId, "1", "2", "False"}, {row(1), row(3), row(4), row(6), row(7)})
     End Sub
 

@@ -363,10 +363,10 @@ Public Class SzlaQueryInvoiceDigestrequest
         Try
             Dim strBuilder As New StringBuilder
             If header Then
-                strBuilder.Append("invoiceNumber;invoiceOperation;invoiceCategory;invoiceIssueDate;supplierTaxNumber;")
-                strBuilder.Append("supplierName;customerTaxNumber;customerName;")
-                strBuilder.Append("paymentMethod;paymentDate;invoiceAppearance;source;invoiceDeliveryDate;currency;")
-                strBuilder.AppendLine("invoiceNetAmount;invoiceNetAmountHUF;invoiceVatAmount;invoiceVatAmountHUF;transactionId;index;insDate")
+                strBuilder.Append("invoiceNumber" & delimiter & "invoiceOperation" & delimiter & "invoiceCategory" & delimiter & "invoiceIssueDate" & delimiter & "supplierTaxNumber" & delimiter)
+                strBuilder.Append("supplierName" & delimiter & "customerTaxNumber" & delimiter & "customerName" & delimiter)
+                strBuilder.Append("paymentMethod" & delimiter & "paymentDate" & delimiter & "invoiceAppearance" & delimiter & "source" & delimiter & "invoiceDeliveryDate" & delimiter & "currency" & delimiter)
+                strBuilder.AppendLine("invoiceNetAmount" & delimiter & "invoiceNetAmountHUF" & delimiter & "invoiceVatAmount" & delimiter & "invoiceVatAmountHUF" & delimiter & "transactionId" & delimiter & "index" & delimiter & "insDate")
             End If
             ' ToShortDateString follows the current culture, so date columns differ between
             ' machines.

@@ -538,9 +538,7 @@ Public Class SzlaQueryInvoiceDataRequest
 
             With invoiceResult
 
-                ' The column row is written without regard to the header argument, and it always
-                ' uses ";".
-                Sb.AppendLine("insdate;insCusUser;source;transactionId;index;batcindex;originalrequestversion;compressedContentIndicator")
+                If header Then Sb.AppendLine("insdate" & delimiter & "insCusUser" & delimiter & "source" & delimiter & "transactionId" & delimiter & "index" & delimiter & "batcindex" & delimiter & "originalrequestversion" & delimiter & "compressedContentIndicator")
 
                 Sb.Append(.auditData.insdate & delimiter)
                 Sb.Append(.auditData.insCusUser & delimiter)
