@@ -130,6 +130,20 @@ Public Class ServiceStandInTests
         program.Send(program.GenXML())
         Assert.Equal({"SZ-1", "SZ-2"}, program.getProcessingResultArray().Select(Function(r) r.invoiceNumber))
         Assert.Contains("2 DONE, 0 ABORTED", program.InvoiceStatus.result.message)
+        ' A reply with no processing results gives no rows.
+        Dim pending As New SzlaQueryTransactionStatus With {.response = "<QueryTransactionStatusResponse xmlns=""http://schemas.nav.gov.hu/OSA/2.0/api""><result><funcCode>OK</funcCode></result></QueryTransactionStatusResponse>"}
+        Assert.Empty(pending.getProcessingResultArray())
+        Dim pendingProgram As New SzlaQueryInvoiceStatus With {.response = "<QueryInvoiceStatusResponse xmlns=""http://schemas.nav.gov.hu/OSA/1.0/api""><result><funcCode>OK</funcCode></result></QueryInvoiceStatusResponse>"}
+        Assert.Empty(pendingProgram.getProcessingResultArray())
+
+        ' A marker in the folder's name does not choose the operation of the files in it.
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & "_STORNO")
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(IO.Path.Combine(folder, "SZ-3.xml"), Invoice("SZ-3"))
+        Dim fromFolder As New SzlaManageInvoiceRequest
+        fromFolder.AddSzamlaXmlfromDirectory(folder)
+        IO.Directory.Delete(folder, True)
+        Assert.Equal(ManageInvoiceOperationType.CREATE, fromFolder.invoiceOperations.invoiceOperation.Single().invoiceOperation)
     End Sub
 
     <Fact>
@@ -194,6 +208,7 @@ Public Class ServiceStandInTests
         Dim refused As SzlaQueryTransactionStatus.StatusResultType = rows.Single(Function(r) r.invoiceStatus = InvoiceStatusType.ABORTED)
         Assert.Equal({"BUSINESS", "ANNULMENT_REFERENCE_NOT_FOUND"}, {refused.messageType, refused.validationErrorCode})
         Assert.Contains("SZ-404", refused.message)
+        Assert.Empty(request.getTechnicalValidationMessages())
     End Sub
 
     <Fact>
@@ -210,6 +225,7 @@ Public Class ServiceStandInTests
         Assert.Equal({1, 1}, {found.currentPage, found.availablePage})
         Assert.Equal(2, found.transaction.Single(Function(t) t.transactionId = transactionId).itemCount)
         Assert.Contains(transactionId & ";", found.getTransactionDelimited())
+        Assert.Matches("^<transactionListResult>.*" & transactionId & ".*</transactionListResult>$", found.GetTransactionXml().Replace(vbLf, "").Replace(vbCr, ""))
         Assert.Equal(0, list(Date.UtcNow.AddDays(-3)).availablePage)
         SignIn("teszt2", "Teszt2-jelszo", "87654321", "cd-8765-4321-abcd-ef01-abcdef987654")
         Assert.Null(list(Date.UtcNow.AddHours(-1)).transaction)
@@ -234,6 +250,10 @@ Public Class ServiceStandInTests
         Dim lines As String() = query.getDigestListDelimited(True, "|").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
         Assert.Equal({21, 21}, lines.Select(Function(line) line.Split("|"c).Length))
         Assert.StartsWith("SZ-2|CREATE|NORMAL|", lines(1))
+        For Each other As String In {New SzlaQueryInvoiceChainDigestRequest With {.digestList = query.digestList}.getDigestListDelimited(True, "|"),
+                                     New SzlaQueryInvoiceDataRequest With {.digestList = query.digestList}.getDigestListDelimited(True, "|")}
+            Assert.Equal({14, 14}, other.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(line) line.Split("|"c).Length))
+        Next
     End Sub
 
     <Fact>
@@ -267,6 +287,9 @@ Public Class ServiceStandInTests
         query.Send(query.GenXML())
         Assert.Equal({1, 1}, {query.currentPage, query.availablePage})
         Assert.Equal({"SZ-1 CREATE", "SZ-1/S1 STORNO"}, query.invoiceChainElement.Select(Function(e) e.invoiceChainDigest.invoiceNumber & " " & e.invoiceChainDigest.invoiceOperation.ToString()))
+        ' The next page's request carries none of the reply.
+        query.page = 2
+        Assert.DoesNotContain("invoiceChainDigestResult", query.GenXML())
     End Sub
 
     <Fact>
@@ -297,6 +320,16 @@ Public Class ServiceStandInTests
         Assert.Equal({lines(1)}, query.getInvoiceResultDelimited(False, "|").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries))
         Dim row As String() = lines(1).Split("|"c)
         Assert.Equal({"teszt1", transactionId, "1", "2", "False"}, {row(1), row(3), row(4), row(6), row(7)})
+
+        Dim zipped As New IO.MemoryStream
+        Using zip As New IO.Compression.GZipStream(zipped, IO.Compression.CompressionMode.Compress)
+            Dim bytes As Byte() = Text.Encoding.UTF8.GetBytes(Invoice("SZ-Z"))
+            zip.Write(bytes, 0, bytes.Length)
+        End Using
+        Dim compressed As New SzlaQueryInvoiceDataRequest With {.response = <QueryInvoiceDataResponse xmlns="http://schemas.nav.gov.hu/OSA/2.0/api"><invoiceDataResult>
+                                                                                <invoiceData><%= Convert.ToBase64String(zipped.ToArray()) %></invoiceData><compressedContentIndicator>true</compressedContentIndicator>
+                                                                            </invoiceDataResult></QueryInvoiceDataResponse>.ToString()}
+        Assert.Contains("<invoiceNumber>SZ-Z</invoiceNumber>", compressed.invoiceXML)
     End Sub
 
     <Fact>
@@ -309,7 +342,10 @@ Public Class ServiceStandInTests
             request.Send(request.GenXML())
             Assert.Null(request.Token)
             Assert.Equal({"ERROR", refused(3)}, {request.GeneralError.result.funcCode.ToString(), request.GeneralError.result.errorCode})
+            Assert.Empty(request.getTechnicalValidationMessages())
         Next
+        Dim unreachable As New SzlaTokenExchangeRequest With {.errorresponse = "Unable to connect to the remote server"}
+        Assert.Empty(unreachable.getTechnicalValidationMessages())
     End Sub
 
     <Fact>

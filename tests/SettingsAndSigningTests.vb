@@ -8,18 +8,24 @@ Imports System.Text
 Public Class SettingsAndSigningTests
 
     <Fact>
-    Public Sub SettingsSavedToAFileLoadBackWithTheirPasswordsAsBase64()
+    Public Sub SettingsSavedToAFileLoadBackWithTheirPasswordsEncrypted()
         Dim name As String = "OnlineSzamla-" & Guid.NewGuid().ToString("N") & ".config"
         Dim file As String = Path.Combine(Path.GetDirectoryName(GetType(AppSettings).Assembly.Location), name)
-        Dim saved As New AppSettings With {.login = "techuser1", .password = "Jelszó1!", .tesztUsed = True, .proxyUsed = 2, .softwareOperation = 1}
+        Dim saved As New AppSettings With {.login = "techuser1", .password = "Jelszó1!", .smtpPassword = "Levél-2", .tesztUsed = True, .proxyUsed = 2, .softwareOperation = 1}
         saved.Save(name)
-        Assert.Contains("<password>" & Convert.ToBase64String(Encoding.UTF8.GetBytes("Jelszó1!")) & "</password>", IO.File.ReadAllText(file))
+        Dim text As String = IO.File.ReadAllText(file)
+        Assert.DoesNotContain(Convert.ToBase64String(Encoding.UTF8.GetBytes("Jelszó1!")), text)
+        Assert.DoesNotContain(Convert.ToBase64String(Encoding.UTF8.GetBytes("Levél-2")), text)
         Dim loaded As AppSettings = New AppSettings().Load(name)
         Assert.Equal("techuser1", loaded.login)
         Assert.Equal("Jelszó1!", loaded.password)
+        Assert.Equal("Levél-2", loaded.smtpPassword)
         Assert.True(loaded.tesztUsed)
         Assert.Equal(2, loaded.proxyUsed)
         Assert.Equal(1, loaded.softwareOperation)
+        ' A file saved before the encryption holds the password's UTF-8 bytes, and it still loads.
+        IO.File.WriteAllText(file, text.Replace(Convert.ToBase64String(saved.encryptPassword), Convert.ToBase64String(Encoding.UTF8.GetBytes("Régi-1"))))
+        Assert.Equal("Régi-1", New AppSettings().Load(name).password)
         IO.File.Delete(file)
     End Sub
 

@@ -35,7 +35,7 @@ Public Class SettingsStoreAndMailTests
     Public Sub SaveThroughTheSqlStandInAndLoadBackGiveTheSameSettings()
         Dim saved As New AppSettings With {.login = "tesztelek", .password = "Jelszó-123", .proxyUsed = 2, .proxy = "127.0.0.1:3128"}
         saved.Save(ConnectionString, SaveCommand)
-        Assert.Contains("<password>" & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Jelszó-123")) & "</password>", sqlHost.StoredValue)
+        Assert.DoesNotContain(Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Jelszó-123")), sqlHost.StoredValue)
 
         Dim loaded As AppSettings = New AppSettings().Load(ConnectionString, LoadCommand)
         Assert.Equal("tesztelek", loaded.login)

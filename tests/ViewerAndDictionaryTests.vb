@@ -134,6 +134,15 @@ Public Class ViewerAndDictionaryTests
             Tree(form).SelectedNode = nodes(0)
             CType(Member(form, "SzótárGenerálásToolStripMenuItem"), ToolStripMenuItem).PerformClick()
             Assert.Equal({"InvoiceData.invoiceNumber", "InvoiceData.invoiceMain.invoice"}, Grid(form).Rows.Cast(Of DataRow).Select(Function(r) r("QualifyedPath").ToString))
+
+            ' A list type and an appinfo item in an annotation.
+            Dim schema As String = Path.Combine(Dir, "lista-" & Guid.NewGuid().ToString("N") & ".xsd")
+            IO.File.WriteAllText(schema, "<xs:schema xmlns:xs='http://www.w3.org/2001/XMLSchema'><xs:element name='kodok'><xs:simpleType><xs:list itemType='xs:int'/></xs:simpleType></xs:element>" &
+                                 "<xs:element name='megjegyzes' type='xs:string'><xs:annotation><xs:appinfo>belso</xs:appinfo><xs:documentation>Megjegyzés</xs:documentation></xs:annotation></xs:element></xs:schema>")
+            form.XSDTreeDisplay(schema)
+            IO.File.Delete(schema)
+            Assert.NotNull(Find(Tree(form).Nodes, "kodok"))
+            Assert.StartsWith("Megjegyzés" & vbCrLf & "[", Find(Tree(form).Nodes, "megjegyzes").ToolTipText)
         End Using
     End Sub
 
@@ -262,6 +271,7 @@ Public Class ViewerAndDictionaryTests
         Assert.Equal(3, doc.Descendants().Count(Function(e) e.Name.LocalName = "line"))
         Assert.Equal("Eladó Kft.", doc.Descendants().Single(Function(e) e.Name.LocalName = "supplierName").Value)
         Assert.Equal(2, doc.Descendants().Count(Function(e) e.Name.LocalName = "summaryByVatRate"))
+        Assert.Equal({"0.27", "0.27", "0"}, doc.Descendants().Where(Function(e) e.Name.LocalName = "lineVatRate").Select(Function(e) CType(e.FirstNode, XElement).Value))
         doc = XDocument.Parse(New Invoice(OperationType.ANNUL).CreateAnnulXML(Invoice()))
         Assert.Equal("SZ-2020/0002", doc.Descendants().Single(Function(e) e.Name.LocalName = "annulmentReference").Value)
         IO.File.Delete(file) : IO.File.Delete(file.Replace(".xml", ".xsd"))

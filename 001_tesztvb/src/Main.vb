@@ -295,11 +295,12 @@ Public Class Main
             Me.TextBox5.Text = SzlaInvoiceDataQueryRequest.currentPage.ToString
             Me.TextBox6.Text = SzlaInvoiceDataQueryRequest.availablePage.ToString
 
-            ' queryResult(0) is read only when at least one page is available. Its invoice bytes
-            ' are decoded as UTF-8 into szamla.xml, which invoiceButton opens later.
+            ' queryResult(0) is read only when at least one page is available. Its invoice bytes,
+            ' unzipped when compressed, are decoded as UTF-8 into szamla.xml, which invoiceButton
+            ' opens later.
             If SzlaInvoiceDataQueryRequest.queryResults.availablePage > 0 Then
                 Dim sw As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(My.Computer.FileSystem.SpecialDirectories.Temp + "\szamla.xml", False)
-                sw.WriteLine(OnlineSzamla.Utils.PrettyXML(System.Text.Encoding.UTF8.GetString(SzlaInvoiceDataQueryRequest.queryResults.queryResult(0).invoiceResult.invoice)))
+                sw.WriteLine(OnlineSzamla.Utils.PrettyXML(System.Text.Encoding.UTF8.GetString(OnlineSzamla.Utils.InvoiceBytes(SzlaInvoiceDataQueryRequest.queryResults.queryResult(0).invoiceResult.invoice, SzlaInvoiceDataQueryRequest.queryResults.queryResult(0).invoiceResult.compressedContentIndicator))))
                 sw.Close()
                 invoiceButton.Enabled = True
 

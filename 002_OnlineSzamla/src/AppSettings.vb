@@ -435,17 +435,17 @@ Public Class AppSettings
             ' The value is read back from the byte array rather than from passwordfield. After
             ' deserialization, which sets only encryptPassword, the password therefore still
             ' appears here.
-            Return Text.Encoding.UTF8.GetString(encryptPassword)
+            Return Unprotect(encryptPassword)
         End Get
         Set(ByVal value As String)
             passwordfield = value
-            ' The string is stored as UTF-8 bytes. Setting Nothing throws, because
-            ' Encoding.GetBytes rejects a null string.
-            encryptPassword = Text.Encoding.UTF8.GetBytes(value)
+            ' The string is stored encrypted for the current user. Setting Nothing throws,
+            ' because Encoding.GetBytes rejects a null string.
+            encryptPassword = Protect(value)
         End Set
     End Property
     ''' <summary>
-    ''' The XML element keeps the name "password" and holds the UTF-8 bytes as base64.
+    ''' The XML element keeps the name "password" and holds the encrypted bytes as base64.
     ''' Browsable(False) hides the raw bytes from the grid.
     ''' </summary>
     <Browsable(False), _
@@ -546,11 +546,11 @@ Public Class AppSettings
     Public Property t_password As String
         Get
             ' Same scheme as password, for the test account.
-            Return Text.Encoding.UTF8.GetString(t_encryptPassword)
+            Return Unprotect(t_encryptPassword)
         End Get
         Set(ByVal value As String)
             t_passwordfield = value
-            t_encryptPassword = Text.Encoding.UTF8.GetBytes(value)
+            t_encryptPassword = Protect(value)
         End Set
     End Property
     ''' <summary>
@@ -709,11 +709,11 @@ Public Class AppSettings
     Public Property smtpPassword As String
         Get
             ' Same scheme as password, for the SMTP account.
-            Return Text.Encoding.UTF8.GetString(encryptsmtpPassword)
+            Return Unprotect(encryptsmtpPassword)
         End Get
         Set(ByVal value As String)
             smtpPasswordfield = value
-            encryptsmtpPassword = Text.Encoding.UTF8.GetBytes(value)
+            encryptsmtpPassword = Protect(value)
         End Set
     End Property
     ''' <summary>
@@ -843,11 +843,11 @@ Public Class AppSettings
     Public Property proxyPassword As String
         Get
             ' Same scheme as password, for the proxy account.
-            Return Text.Encoding.UTF8.GetString(encryptproxyPassword)
+            Return Unprotect(encryptproxyPassword)
         End Get
         Set(ByVal value As String)
             proxyPasswordfield = value
-            encryptproxyPassword = Text.Encoding.UTF8.GetBytes(value)
+            encryptproxyPassword = Protect(value)
         End Set
     End Property
     ''' <summary>
@@ -936,13 +936,13 @@ Public Class AppSettings
                     conn.Open()
                     Using dr As SqlDataReader = cmd.ExecuteReader
                         While dr.Read
-                            SettingsString = CType(dr.Item("navonlineparam"), String)
+                            SettingsString = dr.Item("navonlineparam").ToString
                         End While
                     End Using
                 End Using
             End Using
-            ' When no row is returned or the value is empty, defaults are returned without a
-            ' message.
+            ' When no row is returned or the value is empty or NULL (which ToString makes ""),
+            ' defaults are returned without a message.
             If (SettingsString Is DBNull.Value) OrElse (String.IsNullOrEmpty(SettingsString)) Then
                 Return New AppSettings
             Else
@@ -980,10 +980,10 @@ Public Class AppSettings
             If (SettingsFile.StartsWith("\\")) Or (SettingsFile.Contains(":")) Then Settingspath = SettingsFile
             ' The StreamWriter(path) constructor creates the file or overwrites an existing one,
             ' and writes UTF-8.
-            Dim writer As New StreamWriter(Settingspath)
-            ' Writing a StringWriter writes its ToString(), which is the whole serialized XML.
-            writer.Write(SettingsString)
-            writer.Close()
+            Using writer As New StreamWriter(Settingspath)
+                ' Writing a StringWriter writes its ToString(), which is the whole serialized XML.
+                writer.Write(SettingsString)
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
@@ -1016,6 +1016,22 @@ Public Class AppSettings
             MessageBox.Show(ex.Message)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Passwords are kept encrypted for the current user (DPAPI). Bytes that do not decrypt are
+    ''' read as the UTF-8 text that settings saved before the encryption hold.
+    ''' </summary>
+    Private Shared Function Protect(ByVal value As String) As Byte()
+        Return ProtectedData.Protect(Text.Encoding.UTF8.GetBytes(value), Nothing, DataProtectionScope.CurrentUser)
+    End Function
+
+    Private Shared Function Unprotect(ByVal data As Byte()) As String
+        Try
+            Return Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(data, Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As CryptographicException
+            Return Text.Encoding.UTF8.GetString(data)
+        End Try
+    End Function
 
     Sub crytapp()
         ' placeholder key and IV, replace with real values

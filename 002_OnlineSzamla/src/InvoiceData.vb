@@ -227,9 +227,8 @@ Public Class InvoiceData
 
             svbys.Add(sbv)
         Next
-        ' Summary rows are attached only when there were line rows. Without lines, Tables(2)
-        ' is read but dropped.
-        If lines.Count > 0 Then
+        ' Summary rows are attached only when Tables(2) has rows.
+        If svbys.Count > 0 Then
             DirectCast(invoiceMain.Items(0).invoiceSummary.Items(0), SummaryNormalType).summaryByVatRate = svbys.ToArray
         End If
 

@@ -13,9 +13,9 @@ Public Class SzlaQueryTaxpayer
     Private _errorresponse As String
     Private _decodedExchangeToken As String
 
-    Public TaxPayer As QueryTaxpayerResponse
-    Public GeneralError As GeneralErrorResponse
-    Public GeneralException As GeneralExceptionResponse
+    <Xml.Serialization.XmlIgnore()> Public TaxPayer As QueryTaxpayerResponse
+    <Xml.Serialization.XmlIgnore()> Public GeneralError As GeneralErrorResponse
+    <Xml.Serialization.XmlIgnore()> Public GeneralException As GeneralExceptionResponse
 
     ''' <summary>
     ''' XmlIgnore keeps the reply text out of the serialized request.
@@ -169,6 +169,7 @@ Public Class SzlaQueryTaxpayer
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
         ' This is only valid after an XML error reply has produced GeneralError. Otherwise it
         ' throws.
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 
@@ -308,10 +309,10 @@ Public Class SzlaQueryTransactionList
     Private _response As String
     Private _errorresponse As String
 
-    Public queryResults As QueryTransactionListResponse
-    Public TransactionListResult As TransactionListResultType
-    Public GeneralError As GeneralErrorResponse
-    Public GeneralException As GeneralExceptionResponse
+    <Xml.Serialization.XmlIgnore()> Public queryResults As QueryTransactionListResponse
+    <Xml.Serialization.XmlIgnore()> Public TransactionListResult As TransactionListResultType
+    <Xml.Serialization.XmlIgnore()> Public GeneralError As GeneralErrorResponse
+    <Xml.Serialization.XmlIgnore()> Public GeneralException As GeneralExceptionResponse
 
     <Xml.Serialization.XmlIgnore()>
     Public Property response As String
@@ -436,14 +437,15 @@ Public Class SzlaQueryTransactionList
 
 
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 
     Public Function GetTransactionXml() As String
-        Dim tmp = response.Substring(response.IndexOf("<processingResults>"))
-        ' 20 is the length of "</processingResults>", so the closing tag is kept. If the opening
-        ' tag is missing, the Substring call above gets -1 and throws.
-        tmp = Left(tmp, tmp.IndexOf("</processingResults>") + 20)
+        Dim tmp = response.Substring(response.IndexOf("<transactionListResult>"))
+        ' 24 is the length of "</transactionListResult>", so the closing tag is kept. If the
+        ' opening tag is missing, the Substring call above gets -1 and throws.
+        tmp = Left(tmp, tmp.IndexOf("</transactionListResult>") + 24)
         Return tmp
     End Function
 
@@ -469,10 +471,9 @@ Public Class SzlaQueryTransactionList
             ' into "".
             For Each curData In transaction
                 With curData
-                    ' The "s" format gives yyyy-MM-ddTHH:mm:ss. ".000Z" is appended whatever the
-                    ' DateTime's Kind is, so milliseconds are always zero and UTC is always
-                    ' claimed.
-                    myBuilder.Append(.insDate.ToString("s") & ".000Z" & delimiter)
+                    ' The "s" format gives yyyy-MM-ddTHH:mm:ss of the time turned to UTC, so
+                    ' ".000Z" holds; milliseconds are always zero.
+                    myBuilder.Append(.insDate.ToUniversalTime.ToString("s") & ".000Z" & delimiter)
                     myBuilder.Append(.insCusUser & delimiter)
                     ' GetName returns Nothing for a value not defined in the enum, which leaves
                     ' this column empty.
@@ -533,9 +534,9 @@ Public Class SzlaQueryTransactionStatus
     Private _response As String
     Private _errorresponse As String
 
-    Public InvoiceStatus As QueryTransactionStatusResponseType
-    Public GeneralError As GeneralErrorResponse
-    Public GeneralException As GeneralExceptionResponse
+    <Xml.Serialization.XmlIgnore()> Public InvoiceStatus As QueryTransactionStatusResponseType
+    <Xml.Serialization.XmlIgnore()> Public GeneralError As GeneralErrorResponse
+    <Xml.Serialization.XmlIgnore()> Public GeneralException As GeneralExceptionResponse
 
     <Xml.Serialization.XmlIgnore()>
     Public Property response As String
@@ -648,6 +649,7 @@ Public Class SzlaQueryTransactionStatus
 
 
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 
@@ -662,8 +664,8 @@ Public Class SzlaQueryTransactionStatus
     Public Function getProcessingResult() As List(Of StatusResultType)
         Dim results As List(Of StatusResultType) = Nothing
 
-        ' With no processing results this returns Nothing, not an empty list.
-        ' getProcessingResultArray then fails on ToArray, so callers must test for Nothing.
+        ' With no processing results this returns Nothing, not an empty list;
+        ' getProcessingResultArray gives an empty array then.
         If InvoiceStatus.processingResults Is Nothing Then Return Nothing
         Dim theresults As New List(Of StatusResultType)
 
@@ -740,7 +742,7 @@ Public Class SzlaQueryTransactionStatus
     End Function
 
     Public Function getProcessingResultArray() As StatusResultType()
-        Return getProcessingResult.ToArray
+        Return If(getProcessingResult(), New List(Of StatusResultType)).ToArray
     End Function
 
     ''' <summary>

@@ -72,8 +72,8 @@ Public Class SzlaQueryInvoiceStatus
         End Set
     End Property
 
-    Public InvoiceStatus As QueryInvoiceStatusResponse
-    Public GeneralError As GeneralErrorResponse
+    <XmlIgnore> Public InvoiceStatus As QueryInvoiceStatusResponse
+    <XmlIgnore> Public GeneralError As GeneralErrorResponse
 
     ''' <summary>
     ''' CreateEmptyObject must run first, because the Utils calls below fill in the header and
@@ -153,6 +153,7 @@ Public Class SzlaQueryInvoiceStatus
     ''' Nothing.
     ''' </summary>
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray()
     End Function
 
@@ -256,11 +257,11 @@ Public Class SzlaQueryInvoiceStatus
     End Function
 
     ''' <summary>
-    ''' Throws when getProcessingResult returns Nothing, that is, when the reply has no
+    ''' Empty when getProcessingResult returns Nothing, that is, when the reply has no
     ''' processing results.
     ''' </summary>
     Public Function getProcessingResultArray() As StatusResultType()
-        Return getProcessingResult().ToArray()
+        Return If(getProcessingResult(), New List(Of StatusResultType)).ToArray()
     End Function
 
     Public Class StatusResultType
@@ -389,14 +390,14 @@ Public Class SzlaQueryInvoiceRequest
         End Set
     End Property
 
-    Public QueryResponse As QueryInvoiceResponse
-    Public queryResults As InvoiceQueryResultListType
+    <XmlIgnore> Public QueryResponse As QueryInvoiceResponse
+    <XmlIgnore> Public queryResults As InvoiceQueryResultListType
     ''' <summary>
     ''' The audit data of the page's first invoice.
     ''' </summary>
-    Public auditData As AuditDataType
-    Public GeneralError As GeneralErrorResponse
-    Public GeneralExceptionError As GeneralExceptionResponse
+    <XmlIgnore> Public auditData As AuditDataType
+    <XmlIgnore> Public GeneralError As GeneralErrorResponse
+    <XmlIgnore> Public GeneralExceptionError As GeneralExceptionResponse
 
     Public ReadOnly Property currentPage As Integer
         Get
@@ -486,6 +487,7 @@ Public Class SzlaQueryInvoiceRequest
     End Sub
 
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray()
     End Function
 

@@ -52,7 +52,7 @@ Public Class Szla
         SAddress.postalCode = "1111"
         SAddress.city = "Budapest"
         SAddress.additionalAddressDetail = "Minta utca 12."
-        SAddressType.Item = Address
+        SAddressType.Item = SAddress
         Dim STaxNumberT = New TaxNumberType()
         STaxNumberT.taxpayerId = "87654321"
         STaxNumberT.vatCode = "2"

@@ -23,9 +23,9 @@ Public Class SzlaManageAnnulmentRequest
 	Private xmldata As String = Nothing
        Private _response As String = String.Empty
        Private _errorresponse As String = String.Empty
-       Public Transaction As ManageAnnulmentResponse
-       Public GeneralError As GeneralErrorResponse
-       Public GeneralExceptionError As GeneralExceptionResponse
+       <XmlIgnore> Public Transaction As ManageAnnulmentResponse
+       <XmlIgnore> Public GeneralError As GeneralErrorResponse
+       <XmlIgnore> Public GeneralExceptionError As GeneralExceptionResponse
 
 
 	<XmlIgnore> _
@@ -117,8 +117,9 @@ Public Class SzlaManageAnnulmentRequest
 	End Sub
 
        Private Function ReadSzamlaXML(ByVal xmlFile As String) As String
-           Dim sr As StreamReader = New StreamReader(xmlFile)
-           Return sr.ReadToEnd
+           Using sr As StreamReader = New StreamReader(xmlFile)
+               Return sr.ReadToEnd
+           End Using
        End Function
 
        Private Sub InsertSzamlaXml(ByVal xmlstring As String)
@@ -169,7 +170,8 @@ Public Class SzlaManageAnnulmentRequest
 
        End Sub
        Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
-           ' This is valid only after an XML error body has been parsed into GeneralError.
+           ' Empty unless an XML error body with messages has been parsed into GeneralError.
+           If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
            Return GeneralError.technicalValidationMessages.ToArray
        End Function
    End Class

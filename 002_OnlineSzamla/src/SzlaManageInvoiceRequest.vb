@@ -20,9 +20,9 @@ Imports OnlineSzamla.SHA3.SHA3
        Private xmldata As String = Nothing
        Private _response As String = String.Empty
        Private _errorresponse As String = String.Empty
-       Public Transaction As ManageInvoiceResponse
-       Public GeneralError As GeneralErrorResponse
-       Public GeneralExceptionError As GeneralExceptionResponse
+       <XmlIgnore()> Public Transaction As ManageInvoiceResponse
+       <XmlIgnore()> Public GeneralError As GeneralErrorResponse
+       <XmlIgnore()> Public GeneralExceptionError As GeneralExceptionResponse
 
 
        <XmlIgnore()> _
@@ -89,12 +89,12 @@ Imports OnlineSzamla.SHA3.SHA3
            Dim tmpop As Integer
            For Each xsa As String In lst
                tmpop = operation
-               ' File names are checked without regard to case. "_MODIFY" gives 1, "_STORNO"
-               ' gives 2, and any other name uses the operation argument. A name containing both
-               ' gives 1 because "_MODIFY" is tested first.
-               If xsa.ToUpper.Contains("_MODIFY") Then
+               ' File names, not their folders, are checked without regard to case. "_MODIFY"
+               ' gives 1, "_STORNO" gives 2, and any other name uses the operation argument. A
+               ' name containing both gives 1 because "_MODIFY" is tested first.
+               If Path.GetFileName(xsa).ToUpper.Contains("_MODIFY") Then
                    tmpop = 1
-               ElseIf xsa.ToUpper.Contains("_STORNO") Then
+               ElseIf Path.GetFileName(xsa).ToUpper.Contains("_STORNO") Then
                    tmpop = 2
                Else
                    tmpop = operation
@@ -115,8 +115,9 @@ Imports OnlineSzamla.SHA3.SHA3
        End Sub
 
        Private Function ReadSzamlaXML(ByVal xmlFile As String) As String
-           Dim sr As StreamReader = New StreamReader(xmlFile)
-           Return sr.ReadToEnd
+           Using sr As StreamReader = New StreamReader(xmlFile)
+               Return sr.ReadToEnd
+           End Using
        End Function
 
        Private Sub InsertSzamlaXml(ByVal xmlstring As String, Optional operation As Integer = 0)
@@ -199,6 +200,7 @@ Imports OnlineSzamla.SHA3.SHA3
 
        Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
            ' This is valid only after an XML error body has been parsed into GeneralError.
+           If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
            Return GeneralError.technicalValidationMessages.ToArray
        End Function
    End Class

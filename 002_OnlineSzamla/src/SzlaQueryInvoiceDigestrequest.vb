@@ -1,6 +1,5 @@
 Imports System.Text
 Imports System.IO
-Imports System.Security.Cryptography
 Imports System.Xml
 Imports System.Reflection
 Imports System.ComponentModel
@@ -105,11 +104,11 @@ Public Class SzlaQueryInvoiceDigestrequest
         Utils.SetUser(user, header)
     End Sub
 
-    Public InvoiceDigest As InvoiceDigestResultType
-    Public queryResults As QueryInvoiceDigestResponse
-    Public DigestResult As InvoiceDigestResultType
-    Public digestList As InvoiceDigestType()
-    Public GeneralError As GeneralErrorResponse
+    <Xml.Serialization.XmlIgnore()> Public InvoiceDigest As InvoiceDigestResultType
+    <Xml.Serialization.XmlIgnore()> Public queryResults As QueryInvoiceDigestResponse
+    <Xml.Serialization.XmlIgnore()> Public DigestResult As InvoiceDigestResultType
+    <Xml.Serialization.XmlIgnore()> Public digestList As InvoiceDigestType()
+    <Xml.Serialization.XmlIgnore()> Public GeneralError As GeneralErrorResponse
     Private Paramstable As DataTable
 
     Private Property invoiceNumberQuery As InvoiceNumberQueryType
@@ -352,6 +351,7 @@ Public Class SzlaQueryInvoiceDigestrequest
     End Sub
 
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 
@@ -391,9 +391,9 @@ Public Class SzlaQueryInvoiceDigestrequest
                 strBuilder.Append(invitem.invoiceVatAmountHUF.ToString & delimiter)
                 strBuilder.Append(invitem.transactionId & delimiter)
                 strBuilder.Append(invitem.index.ToString & delimiter)
-                ' The "s" format has no fractional part, so milliseconds are always written as
-                ' ".000" and a "Z" suffix is added.
-                strBuilder.AppendLine(invitem.insDate.ToString("s") & ".000Z")
+                ' The "s" format of the time turned to UTC has no fractional part, so
+                ' milliseconds are always written as ".000" and a "Z" suffix is added.
+                strBuilder.AppendLine(invitem.insDate.ToUniversalTime.ToString("s") & ".000Z")
             Next
             Return strBuilder.ToString
         Catch ex As Exception

@@ -20,9 +20,9 @@ Public Class SzlaTokenExchangeRequest
     Private _response As String = String.Empty
     Private _errorresponse As String = String.Empty
     Private _decodedExchangeToken As String = String.Empty
-    Public Token As TokenExchangeResponse
-    Public GeneralException As GeneralExceptionResponse
-    Public GeneralError As GeneralErrorResponse
+    <System.Xml.Serialization.XmlIgnoreAttribute()> Public Token As TokenExchangeResponse
+    <System.Xml.Serialization.XmlIgnoreAttribute()> Public GeneralException As GeneralExceptionResponse
+    <System.Xml.Serialization.XmlIgnoreAttribute()> Public GeneralError As GeneralErrorResponse
 
     <System.Xml.Serialization.XmlIgnoreAttribute()> _
     Public Property response() As String
@@ -142,6 +142,7 @@ Public Class SzlaTokenExchangeRequest
 
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
         ' GeneralError is Nothing unless an error reply deserialized as GeneralErrorResponse.
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 End Class

@@ -170,6 +170,17 @@ Public Module Utils
     End Function
 
     ''' <summary>
+    ''' A reply's invoice bytes, unzipped when the reply marks them as gzip-compressed.
+    ''' </summary>
+    Public Function InvoiceBytes(ByVal data As Byte(), ByVal compressed As Boolean) As Byte()
+        If Not compressed Then Return data
+        Using zip As New Compression.GZipStream(New MemoryStream(data), Compression.CompressionMode.Decompress), unzipped As New MemoryStream
+            zip.CopyTo(unzipped)
+            Return unzipped.ToArray()
+        End Using
+    End Function
+
+    ''' <summary>
     ''' Sets the member at a dotted path, e.g. "invoiceQuery.invoiceNumber" or "Items(0).invoiceNetAmount".
     ''' A part names a property, or the element name of a choice property (then its choice identifier is
     ''' set too); "[]" marks of the viewer's paths are dropped. With create, missing objects and array

@@ -692,9 +692,7 @@ Public Class Invoice
                 If ISzotar.ContainsKey(key) AndAlso ISzotar(key).Contains(".line") Then
                     Dim tagName As String = ISzotar(key).Substring(ISzotar(key).IndexOf(".line") + 1)
                     tagName = tagName.Substring(tagName.IndexOf(".") + 1)
-                    'vatPercentage mezőt kihagyjuk
-                    If tagName.Contains(".vatPercentage") Then Continue For
-                    SetObjProperty(invoiceLine, tagName.Replace(".vatPercentage", ".ItemElementName"), dr(key))
+                    SetObjProperty(invoiceLine, tagName.Replace(".vatPercentage", ".Item"), dr(key))
                 End If
             Next
             invoiceLines.Add(invoiceLine)
@@ -721,7 +719,7 @@ Public Class Invoice
             summaryByVatrateList.Add(summaryByVatrate)
         Next
         ' rekord hozzáadása a summaryByVatRate-hez
-        If invoiceLines.Count > 0 Then
+        If summaryByVatrateList.Count > 0 Then
             CType(item.invoiceSummary.Items(0), SummaryNormalType).summaryByVatRate = summaryByVatrateList.ToArray
         End If
         

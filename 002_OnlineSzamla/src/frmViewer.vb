@@ -283,7 +283,7 @@ Public Class frmViewer
                 newnode.ToolTipText = newnode.Tag
             End If
 
-            Dim restriction As XmlSchemaSimpleTypeRestriction = CType(simplenode.Content, XmlSchemaSimpleTypeRestriction)
+            Dim restriction As XmlSchemaSimpleTypeRestriction = TryCast(simplenode.Content, XmlSchemaSimpleTypeRestriction)
 
             If Not restriction Is Nothing Then
                 ' A built-in type shows its own datatype class name, with its leading "Datatype_"
@@ -355,13 +355,15 @@ Public Class frmViewer
     End Sub
 
     ''' <summary>
-    ''' Joins the inner text of every documentation node, one line each, for the node's tooltip.
+    ''' Joins the inner text of every documentation node, one line each, for the node's tooltip;
+    ''' appinfo items are skipped.
     ''' </summary>
     Private Function getAnnotation(ByVal Annotation As XmlSchemaAnnotation) As String
         Dim s As String = String.Empty
         Dim enumitems As XmlSchemaObjectEnumerator = Annotation.Items.GetEnumerator
         While enumitems.MoveNext
-            Dim doc As XmlSchemaDocumentation = enumitems.Current
+            Dim doc As XmlSchemaDocumentation = TryCast(enumitems.Current, XmlSchemaDocumentation)
+            If doc Is Nothing Then Continue While
             Dim nodes As Xml.XmlNode() = doc.Markup
             For Each node As Xml.XmlNode In nodes
                 s &= node.InnerText & vbCrLf
@@ -473,7 +475,7 @@ Public Class frmViewer
                 SerzObject.SerializeTreeView(TreeView1, SaveFileDialog1.FileName)
             End If
         Else
-            If System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xsd") OrElse System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xsd") Then
+            If System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xsd") OrElse System.IO.File.Exists(Application.StartupPath & "\InvoiceDefs\ISzotar.xml") Then
                 If MessageBox.Show("Felülírja a mentett szótár adatokat?", "", MessageBoxButtons.YesNo) = DialogResult.No Then
                     Exit Sub
                 End If
@@ -483,7 +485,7 @@ Public Class frmViewer
             If SaveFileDialog1.ShowDialog = DialogResult.OK Then
                 ' The schema is written next to the data file, for example szotar.xml and
                 ' szotar.xsd.
-                dt.WriteXmlSchema(SaveFileDialog1.FileName.ToString.Replace(".xml", ".xsd"), True)
+                dt.WriteXmlSchema(System.IO.Path.ChangeExtension(SaveFileDialog1.FileName, ".xsd"), True)
                 dt.WriteXml(SaveFileDialog1.FileName, True)
             End If
         End If

@@ -19,12 +19,12 @@ Public Class SzlaQueryInvoiceChainDigestRequest
     Private _response As String = String.Empty
     Private _errorresponse As String = String.Empty
 
-    Public queryResults As QueryInvoiceChainDigestResponse
-    Public invoiceChaindigestResult As InvoiceChainDigestResultType
-    Public auditData As AuditDataType
-    Public digestList() As InvoiceDigestType
+    <System.Xml.Serialization.XmlIgnore()> Public queryResults As QueryInvoiceChainDigestResponse
+    <System.Xml.Serialization.XmlIgnore()> Public invoiceChaindigestResult As InvoiceChainDigestResultType
+    <System.Xml.Serialization.XmlIgnore()> Public auditData As AuditDataType
+    <System.Xml.Serialization.XmlIgnore()> Public digestList() As InvoiceDigestType
 
-    Public GeneralError As GeneralErrorResponse
+    <System.Xml.Serialization.XmlIgnore()> Public GeneralError As GeneralErrorResponse
 
     ''' <summary>
     ''' XmlIgnore keeps the reply text out of the request XML that GenXML builds from this same
@@ -167,6 +167,7 @@ Public Class SzlaQueryInvoiceChainDigestRequest
 
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
         ' ToArray hands back a copy, so callers cannot change the array held by GeneralError.
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 
@@ -175,22 +176,22 @@ Public Class SzlaQueryInvoiceChainDigestRequest
     End Function
 
     ''' <summary>
-    ''' The header row is always written with ";" whatever delimiter is passed. Any exception, for
-    ''' example when digestList is Nothing, yields "".
+    ''' The header row and the rows use the delimiter passed. Any exception, for example when
+    ''' digestList is Nothing, yields "".
     ''' </summary>
     Public Function getDigestListDelimited(Optional header As Boolean = True, Optional delimiter As String = ";") As String
         Try
             Dim Sb As New System.Text.StringBuilder
             If header Then
-                Sb.Append("invoiceNumber;invoiceOperation;invoiceCategory;invoiceIssueDate;customerTaxNumber;")
-                Sb.Append("paymentMethod;invoiceAppearance;source;invoiceDelivery;currency;")
-                Sb.AppendLine("invoiceNetAmount;invoiceVatAmountHUF;transactionId;index")
+                Sb.Append("invoiceNumber" & delimiter & "invoiceOperation" & delimiter & "invoiceCategory" & delimiter & "invoiceIssueDate" & delimiter & "customerTaxNumber" & delimiter)
+                Sb.Append("paymentMethod" & delimiter & "invoiceAppearance" & delimiter & "source" & delimiter & "invoiceDelivery" & delimiter & "currency" & delimiter)
+                Sb.AppendLine("invoiceNetAmount" & delimiter & "invoiceVatAmountHUF" & delimiter & "transactionId" & delimiter & "index")
             End If
             For Each item As InvoiceDigestType In digestList
                 Sb.Append(item.invoiceNumber & delimiter)
                 ' Enum.GetName returns Nothing for a value with no defined name, which leaves the
                 ' field empty.
-                Sb.Append([Enum].GetName(GetType(InvoiceOperationType), item.invoiceOperation) & delimiter)
+                Sb.Append([Enum].GetName(GetType(ManageInvoiceOperationType), item.invoiceOperation) & delimiter)
                 Sb.Append([Enum].GetName(GetType(InvoiceCategoryType), item.invoiceCategory) & delimiter)
                 ' The short date format follows the current culture, so the text differs between
                 ' machines.
@@ -199,6 +200,7 @@ Public Class SzlaQueryInvoiceChainDigestRequest
                 Sb.Append([Enum].GetName(GetType(PaymentMethodType), item.paymentMethod) & delimiter)
                 Sb.Append([Enum].GetName(GetType(InvoiceAppearanceType), item.invoiceAppearance) & delimiter)
                 Sb.Append([Enum].GetName(GetType(SourceType), item.source) & delimiter)
+                Sb.Append(item.invoiceDeliveryDate.ToShortDateString() & delimiter)
                 Sb.Append(item.currency & delimiter)
                 Sb.Append(item.invoiceNetAmount.ToString & delimiter)
                 Sb.Append(item.invoiceVatAmountHUF.ToString & delimiter)
@@ -259,9 +261,9 @@ Public Class SzlaQueryInvoiceCheckRequest
     Private _response As String = String.Empty
     Private _errorresponse As String = String.Empty
 
-    Public CheckInvoice As QueryInvoiceCheckResponse
-    Public GeneralError As GeneralErrorResponse
-    Public GeneralException As GeneralExceptionResponse
+    <System.Xml.Serialization.XmlIgnore()> Public CheckInvoice As QueryInvoiceCheckResponse
+    <System.Xml.Serialization.XmlIgnore()> Public GeneralError As GeneralErrorResponse
+    <System.Xml.Serialization.XmlIgnore()> Public GeneralException As GeneralExceptionResponse
     Public Sub CreateEmptyObject() Implements NavInterface.CreateEmptyObject
         header = New BasicHeaderType()
         user = New UserHeaderType()
@@ -357,6 +359,7 @@ Public Class SzlaQueryInvoiceCheckRequest
 
     End Sub
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 
@@ -379,13 +382,13 @@ Public Class SzlaQueryInvoiceDataRequest
     Private _response As String = String.Empty
     Private _errorresponse As String = String.Empty
 
-    Public InvoiceData As QueryInvoiceDataResponse
-    Public queryResults As QueryInvoiceDataResponse
-    Public invoiceResult As InvoiceDataResultType
-    Public auditData As AuditDataType
-    Public digestList() As InvoiceDigestType
+    <System.Xml.Serialization.XmlIgnore()> Public InvoiceData As QueryInvoiceDataResponse
+    <System.Xml.Serialization.XmlIgnore()> Public queryResults As QueryInvoiceDataResponse
+    <System.Xml.Serialization.XmlIgnore()> Public invoiceResult As InvoiceDataResultType
+    <System.Xml.Serialization.XmlIgnore()> Public auditData As AuditDataType
+    <System.Xml.Serialization.XmlIgnore()> Public digestList() As InvoiceDigestType
 
-    Public GeneralError As GeneralErrorResponse
+    <System.Xml.Serialization.XmlIgnore()> Public GeneralError As GeneralErrorResponse
 
     <System.Xml.Serialization.XmlIgnore()>
     Property response As String
@@ -417,10 +420,11 @@ Public Class SzlaQueryInvoiceDataRequest
 
     Public ReadOnly Property invoiceXML As String
         Get
-            ' invoiceData holds the invoice as bytes. They are decoded as UTF-8 and reformatted,
-            ' and the result is empty when the reply carried no invoiceDataResult.
+            ' invoiceData holds the invoice as bytes, gzip-compressed when compressedContentIndicator
+            ' says so. They are decoded as UTF-8 and reformatted, and the result is empty when the
+            ' reply carried no invoiceDataResult.
             If Not InvoiceData.invoiceDataResult Is Nothing Then
-                Return Utils.PrettyXML(System.Text.Encoding.UTF8.GetString(InvoiceData.invoiceDataResult.invoiceData))
+                Return Utils.PrettyXML(System.Text.Encoding.UTF8.GetString(Utils.InvoiceBytes(InvoiceData.invoiceDataResult.invoiceData, InvoiceData.invoiceDataResult.compressedContentIndicator)))
             End If
             Return String.Empty
         End Get
@@ -491,6 +495,7 @@ Public Class SzlaQueryInvoiceDataRequest
 
     End Sub
     Public Function getTechnicalValidationMessages() As TechnicalValidationResultType()
+        If GeneralError Is Nothing OrElse GeneralError.technicalValidationMessages Is Nothing Then Return New TechnicalValidationResultType() {}
         Return GeneralError.technicalValidationMessages.ToArray
     End Function
 
@@ -502,19 +507,20 @@ Public Class SzlaQueryInvoiceDataRequest
         Try
             Dim Sb As New System.Text.StringBuilder
             If header Then
-                Sb.Append("invoiceNumber;invoiceOperation;invoiceCategory;invoiceIssueDate;customerTaxNumber;")
-                Sb.Append("paymentMethod;invoiceAppearance;source;invoiceDelivery;currency;")
-                Sb.AppendLine("invoiceNetAmount;invoiceVatAmountHUF;transactionId;index")
+                Sb.Append("invoiceNumber" & delimiter & "invoiceOperation" & delimiter & "invoiceCategory" & delimiter & "invoiceIssueDate" & delimiter & "customerTaxNumber" & delimiter)
+                Sb.Append("paymentMethod" & delimiter & "invoiceAppearance" & delimiter & "source" & delimiter & "invoiceDelivery" & delimiter & "currency" & delimiter)
+                Sb.AppendLine("invoiceNetAmount" & delimiter & "invoiceVatAmountHUF" & delimiter & "transactionId" & delimiter & "index")
             End If
             For Each item As InvoiceDigestType In digestList
                 Sb.Append(item.invoiceNumber & delimiter)
-                Sb.Append([Enum].GetName(GetType(InvoiceOperationType), item.invoiceOperation) & delimiter)
+                Sb.Append([Enum].GetName(GetType(ManageInvoiceOperationType), item.invoiceOperation) & delimiter)
                 Sb.Append([Enum].GetName(GetType(InvoiceCategoryType), item.invoiceCategory) & delimiter)
                 Sb.Append(item.invoiceIssueDate.ToShortDateString() & delimiter)
                 Sb.Append(item.customerTaxNumber & delimiter)
                 Sb.Append([Enum].GetName(GetType(PaymentMethodType), item.paymentMethod) & delimiter)
                 Sb.Append([Enum].GetName(GetType(InvoiceAppearanceType), item.invoiceAppearance) & delimiter)
                 Sb.Append([Enum].GetName(GetType(SourceType), item.source) & delimiter)
+                Sb.Append(item.invoiceDeliveryDate.ToShortDateString() & delimiter)
                 Sb.Append(item.currency & delimiter)
                 Sb.Append(item.invoiceNetAmount.ToString & delimiter)
                 Sb.Append(item.invoiceVatAmountHUF.ToString & delimiter)
