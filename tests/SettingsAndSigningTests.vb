@@ -25,6 +25,10 @@ Public Class SettingsAndSigningTests
         Assert.Equal(1, loaded.softwareOperation)
         ' A file saved before the encryption holds the password's UTF-8 bytes, and it still loads.
         IO.File.WriteAllText(file, text.Replace(Convert.ToBase64String(saved.encryptPassword), Convert.ToBase64String(Encoding.UTF8.GetBytes("Régi-1"))))
+        Dim old As AppSettings = New AppSettings().Load(name)
+        Assert.Equal("Régi-1", old.password)
+        old.Save(name)
+        Assert.DoesNotContain(Convert.ToBase64String(Encoding.UTF8.GetBytes("Régi-1")), IO.File.ReadAllText(file))
         Assert.Equal("Régi-1", New AppSettings().Load(name).password)
         IO.File.Delete(file)
     End Sub

@@ -975,6 +975,7 @@ Public Class AppSettings
             ' property.
             Dim SettingsString As StringWriter = New StringWriterWithEncoding(Text.Encoding.UTF8)
             ' write the Settings to file
+            ProtectPasswords()
             s.Serialize(SettingsString, Me)
             Dim Settingspath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\" & SettingsFile
             If (SettingsFile.StartsWith("\\")) Or (SettingsFile.Contains(":")) Then Settingspath = SettingsFile
@@ -997,6 +998,7 @@ Public Class AppSettings
             ' Save uses a UTF-8 writer instead.
             Dim SettingsString As StringWriter = New StringWriter
             ' write the Settings to file
+            ProtectPasswords()
             s.Serialize(SettingsString, Me)
 
             Using conn As New SqlConnection(connectionString)
@@ -1032,6 +1034,17 @@ Public Class AppSettings
             Return Text.Encoding.UTF8.GetString(data)
         End Try
     End Function
+
+    ''' <summary>
+    ''' Setting each password again encrypts the plain bytes of settings loaded from before the
+    ''' encryption, so that Save writes no password in plain text.
+    ''' </summary>
+    Private Sub ProtectPasswords()
+        password = password
+        t_password = t_password
+        smtpPassword = smtpPassword
+        proxyPassword = proxyPassword
+    End Sub
 
     Sub crytapp()
         ' placeholder key and IV, replace with real values

@@ -208,10 +208,16 @@ Public Class frmViewer
         ' the tree is still built after them.
         AddHandler xss.ValidationEventHandler, AddressOf ValidationCallback
 
-        'Add the schema to the collection.
-        xss.Add(Nothing, XSDFilename)
-        'Compile the schemas.
-        xss.Compile()
+        Try
+            'Add the schema to the collection.
+            xss.Add(Nothing, XSDFilename)
+            'Compile the schemas.
+            xss.Compile()
+        Catch ex As Exception
+            ' A file that is not XML is reported as the XML loader does, and the tree is kept.
+            MessageBox.Show(ex.Message)
+            Exit Sub
+        End Try
 
         Me.TreeView1.Nodes.Clear()
 
