@@ -124,14 +124,13 @@ Public Class SzlaManageAnnulmentRequest
 
        Private Sub InsertSzamlaXml(ByVal xmlstring As String)
 
-           Dim ci As Integer = aops.Count
-           Dim io As AnnulmentOperationType = New AnnulmentOperationType
+           Dim ao As AnnulmentOperationType = New AnnulmentOperationType
            ' index is 1-based and follows insertion order, which is also the hashing order in
            ' Signature.
-           io.index = ci + 1
-           io.invoiceAnnulment = Encoding.UTF8.GetBytes(xmlstring)
-		io.annulmentOperation = ManageAnnulmentOperationType.ANNUL
-           aops.Add(io)
+           ao.index = aops.Count + 1
+           ao.invoiceAnnulment = Encoding.UTF8.GetBytes(xmlstring)
+		ao.annulmentOperation = ManageAnnulmentOperationType.ANNUL
+           aops.Add(ao)
 	End Sub
        Public Function GenXML() As String
            Signature()
@@ -143,7 +142,6 @@ Public Class SzlaManageAnnulmentRequest
        End Function
 
        Public Sub Signature()
-           Dim uh As UserHeaderType = MyBase.user
            ' The signature input is requestId, then the UTC time as yyyyMMddHHmmss, then signKey.
            ' For each operation, the SHA3-512 hash of "ANNUL" plus the base64 of its bytes is
            ' appended, and the whole string is hashed again.
@@ -153,8 +151,7 @@ Public Class SzlaManageAnnulmentRequest
                basesignature &= CalculateSHA3(Xmlstr, SHA3Bitsize.SHA512)
            Next
            rsbyte = Encoding.ASCII.GetBytes(basesignature)
-           uh.requestSignature = CalculateSHA3(basesignature, SHA3Bitsize.SHA512)
-           uh = Nothing
+           MyBase.user.requestSignature = CalculateSHA3(basesignature, SHA3Bitsize.SHA512)
        End Sub
        Public Sub Send(ByVal xmldata As String)
            Dim ea As SendRequestEventArgs = New SendRequestEventArgs

@@ -88,14 +88,13 @@ Imports OnlineSzamla.SHA3.SHA3
            Dim lst As String() = Directory.GetFiles(xmldir, "*.xml")
            Dim tmpop As Integer
            For Each xsa As String In lst
-               tmpop = operation
                ' File names, not their folders, are checked without regard to case. "_MODIFY"
-               ' gives 1, "_STORNO" gives 2, and any other name uses the operation argument. A
-               ' name containing both gives 1 because "_MODIFY" is tested first.
+               ' gives MODIFY, "_STORNO" gives STORNO, and any other name uses the operation argument. A
+               ' name containing both gives MODIFY because "_MODIFY" is tested first.
                If Path.GetFileName(xsa).ToUpper.Contains("_MODIFY") Then
-                   tmpop = 1
+                   tmpop = ManageInvoiceOperationType.MODIFY
                ElseIf Path.GetFileName(xsa).ToUpper.Contains("_STORNO") Then
-                   tmpop = 2
+                   tmpop = ManageInvoiceOperationType.STORNO
                Else
                    tmpop = operation
                End If
@@ -121,11 +120,10 @@ Imports OnlineSzamla.SHA3.SHA3
        End Function
 
        Private Sub InsertSzamlaXml(ByVal xmlstring As String, Optional operation As Integer = 0)
-           Dim ci As Integer = ivops.Count
            Dim io As InvoiceOperationType = New InvoiceOperationType
            ' index is 1-based and follows insertion order, which is also the hashing order in
            ' Signature.
-           io.index = ci + 1
+           io.index = ivops.Count + 1
            io.invoiceOperation = operation
            io.invoiceData = Encoding.UTF8.GetBytes(xmlstring)
            ivops.Add(io)
@@ -140,7 +138,6 @@ Imports OnlineSzamla.SHA3.SHA3
        End Function
 
        Public Sub Signature()
-           Dim uh As UserHeaderType = MyBase.user
            Dim basesignature As String = MyBase.header.requestId & Utils.utcDate.ToString("yyyyMMddHHmmss") & Utils.signKey
            ' At least one Add method must run before GenXML, since ivoplist.invoiceOperation is
            ' set only there. The enum's ToString gives its name, such as CREATE, when the value
@@ -154,8 +151,7 @@ Imports OnlineSzamla.SHA3.SHA3
            rsbyte = Encoding.ASCII.GetBytes(basesignature)
            ' The final SHA3-512 covers requestId, time, signKey and all per-operation hashes, so
            ' changing any document or the order of documents changes the signature.
-           uh.requestSignature = CalculateSHA3(basesignature, SHA3Bitsize.SHA512)
-           uh = Nothing
+           MyBase.user.requestSignature = CalculateSHA3(basesignature, SHA3Bitsize.SHA512)
        End Sub
 
        Public Sub Send(ByVal xmldata As String)

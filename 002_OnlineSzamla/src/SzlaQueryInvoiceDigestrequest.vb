@@ -284,20 +284,18 @@ Public Class SzlaQueryInvoiceDigestrequest
     ''' The text is split at the first dot. When the part before it names no enum in the
     ''' OnlineSzamla namespace of this assembly, the text is returned unchanged.
     ''' </summary>
-    Private Function ParseEnumValue(Enums As String) As String
-        Dim EnumCategory As String = Left(Enums, Enums.IndexOf("."))
-        Dim EnumValue As String = Enums.Substring(Enums.IndexOf(".") + 1)
-        Dim t As Assembly = Assembly.GetExecutingAssembly()
-        Dim en As Type = t.GetType("OnlineSzamla." & EnumCategory)
-        If en Is Nothing OrElse Not en.IsEnum Then Return Enums
-        Return CStr(System.Enum.Parse(en, EnumValue))
+    Private Function ParseEnumValue(enumText As String) As String
+        Dim EnumCategory As String = Left(enumText, enumText.IndexOf("."))
+        Dim EnumValue As String = enumText.Substring(enumText.IndexOf(".") + 1)
+        Dim enumType As Type = Assembly.GetExecutingAssembly().GetType("OnlineSzamla." & EnumCategory)
+        If enumType Is Nothing OrElse Not enumType.IsEnum Then Return enumText
+        Return CStr(System.Enum.Parse(enumType, EnumValue))
     End Function
 
 
     Public Sub SetIssueDate()
         ' This replaces any mandatory filter with an empty date interval.
-        Dim datum As New DateIntervalParamType
-        Me.invoiceQueryParams.mandatoryQueryParams.Item = datum
+        Me.invoiceQueryParams.mandatoryQueryParams.Item = New DateIntervalParamType
     End Sub
 
     Public Function GenXML() As String
@@ -407,9 +405,7 @@ Public Class SzlaQueryInvoiceDigestrequest
 
         Dim strBuilder As New StringBuilder()
         Try
-            Dim res As InvoiceDigestResultType = DigestResult
             strBuilder.AppendLine("insdate;insCusUser;source;transactionId;originalInvoiceNumber;modificationIssueDate;modificationTimestamp;modifyWithoutMaster;lastModificationReference;compressedContentIndicator")
-            res = Nothing
             Return strBuilder.ToString
         Catch ex As Exception
             Return ""

@@ -58,8 +58,6 @@ Public Class SzlaTokenExchangeRequest
         MyBase.New()
         ' header and user must exist before the Utils setters fill them.
         CreateEmptyObject()
-        ' Call N.I. implementation
-        CType(Me, NavInterface).CreateEmptyObject()
         Utils.SetHeader(Me.header)
         Utils.SetSoftware(Me.software)
         Utils.SetUser(Me.user, Me.header)
