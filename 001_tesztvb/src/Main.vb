@@ -202,8 +202,7 @@ Public Class Main
         Finally
             If TrackingCheckBox.Checked Then
                 If attachments.Count > 0 Then
-                    Dim cima As Integer = attachments.Count
-                    MessageBox.Show(cima.ToString + " csatolmány küldése")
+                    MessageBox.Show(attachments.Count.ToString + " csatolmány küldése")
                     SendMail(attachments)
                 End If
             End If
@@ -420,8 +419,7 @@ Public Class Main
         auditDataRadioButton.Enabled = True
         digestListRadioButton.Enabled = True
 
-        Dim _tab As Control = CType(sender, Control)
-        If CType(_tab, TabControl).SelectedTab Is tabPage6 Then
+        If CType(sender, TabControl).SelectedTab Is tabPage6 Then
             RichTextBox1.Text = OnlineSzamla.Utils.History
         Else
 
@@ -439,7 +437,7 @@ Public Class Main
         Me.RichTextBox2.Text = OnlineSzamla.Utils.XsdXmlSchemaValidate(textBox1.Text, OnlineSzamla.Utils.XSDFilePath)
     End Sub
 
-    Private Sub Chec3rdkButton_Click(sender As System.Object, e As System.EventArgs) Handles Check3rdButton.Click
+    Private Sub Check3rdButton_Click(sender As System.Object, e As System.EventArgs) Handles Check3rdButton.Click
         Me.RichTextBox1.Text = OnlineSzamla.Utils.XsdXmlValidate(textBox1.Text, OnlineSzamla.Utils.XSDFilePath)
     End Sub
 
