@@ -187,7 +187,7 @@ Public Class SzlaQueryTaxpayer
                 ' list wins. Name and tax number are set only inside this loop, so they stay empty
                 ' when the list is empty.
                 For Each foundAddress In TaxPayer.taxpayerData.taxpayerAddressList
-                    Dim testAddress As DetailedAddressType
+                    Dim address As DetailedAddressType
                     With results
 
                         If TaxPayer.taxpayerData.taxpayerName IsNot Nothing Then
@@ -198,19 +198,18 @@ Public Class SzlaQueryTaxpayer
                         End If
 
                         If Not foundAddress Is Nothing Then
-                            testAddress = foundAddress.taxpayerAddress
+                            address = foundAddress.taxpayerAddress
                             .taxpayerAddressType = foundAddress.taxpayerAddressType
-                            .countryCode = testAddress.countryCode
-                            .postalCode = testAddress.postalCode
-                            .city = testAddress.city
-                            .streetName = testAddress.streetName
-                            .publicPlaceCategory = testAddress.publicPlaceCategory
-                            .number = testAddress.number
-                            .building = testAddress.building
-                            .staircase = testAddress.staircase
-                            .floor = testAddress.floor
-                            .door = testAddress.door
-                            testAddress = Nothing
+                            .countryCode = address.countryCode
+                            .postalCode = address.postalCode
+                            .city = address.city
+                            .streetName = address.streetName
+                            .publicPlaceCategory = address.publicPlaceCategory
+                            .number = address.number
+                            .building = address.building
+                            .staircase = address.staircase
+                            .floor = address.floor
+                            .door = address.door
                         End If
                     End With
                 Next
@@ -232,7 +231,7 @@ Public Class SzlaQueryTaxpayer
 
     Public Function getTaxPayerDatasDelimited(Optional header As Boolean = True, Optional delimiter As String = ";") As String
         Dim myBuilder As New System.Text.StringBuilder
-        Dim theData As New taxPayerDatas
+        Dim theData As taxPayerDatas
 
         ' This call is outside the Try, so a missing TaxPayer throws instead of returning "".
         theData = getTaxPayerDatas()
@@ -662,32 +661,30 @@ Public Class SzlaQueryTransactionStatus
     End Function
 
     Public Function getProcessingResult() As List(Of StatusResultType)
-        Dim results As List(Of StatusResultType) = Nothing
-
         ' With no processing results this returns Nothing, not an empty list;
         ' getProcessingResultArray gives an empty array then.
         If InvoiceStatus.processingResults Is Nothing Then Return Nothing
-        Dim theresults As New List(Of StatusResultType)
+        Dim results As New List(Of StatusResultType)
 
         ' processingResult must be non-null whenever processingResults is present.
         For Each item As ProcessingResultType In InvoiceStatus.processingResults.processingResult
             Dim tmpResult As StatusResultType
             Dim invoiceNumber As String
-            Dim data As Byte()
-            Dim tmp As String
-            data = item.originalRequest
-            If data IsNot Nothing Then
-                tmp = Text.Encoding.UTF8.GetString(data)
+            Dim xmlbyte As Byte()
+            Dim xmlRequest As String
+            xmlbyte = item.originalRequest
+            If xmlbyte IsNot Nothing Then
+                xmlRequest = Text.Encoding.UTF8.GetString(xmlbyte)
 
-                If tmp.Contains("<invoiceNumber>") Then
+                If xmlRequest.Contains("<invoiceNumber>") Then
                     ' 15 is the length of "<invoiceNumber>", so the cut starts right after the
                     ' opening tag. For "<invoiceNumber>A-1</invoiceNumber>" the text left after
                     ' this line is "A-1</invoiceNumber>", and the next line trims it to "A-1".
-                    invoiceNumber = tmp.Substring(tmp.IndexOf("<invoiceNumber>") + 15)
+                    invoiceNumber = xmlRequest.Substring(xmlRequest.IndexOf("<invoiceNumber>") + 15)
                     invoiceNumber = Left(invoiceNumber, invoiceNumber.IndexOf("</invoiceNumber>"))
                 Else
                     ' Without the tag, the whole decoded request becomes the invoice number.
-                    invoiceNumber = tmp
+                    invoiceNumber = xmlRequest
                 End If
             Else
                 invoiceNumber = ""
@@ -706,7 +703,7 @@ Public Class SzlaQueryTransactionStatus
                     tmpResult.validationErrorCode = curItem.validationErrorCode
                     tmpResult.message = curItem.message
                     tmpResult.invoiceNumber = invoiceNumber
-                    theresults.Add(tmpResult)
+                    results.Add(tmpResult)
                 Next
 
             ElseIf item.technicalValidationMessages IsNot Nothing Then
@@ -722,7 +719,7 @@ Public Class SzlaQueryTransactionStatus
                     tmpResult.validationErrorCode = curItem.validationErrorCode
                     tmpResult.message = curItem.message
                     tmpResult.invoiceNumber = invoiceNumber
-                    theresults.Add(tmpResult)
+                    results.Add(tmpResult)
                 Next
             Else
                 tmpResult = New StatusResultType(Nothing)
@@ -733,12 +730,12 @@ Public Class SzlaQueryTransactionStatus
                 tmpResult.validationErrorCode = Nothing
                 tmpResult.message = Nothing
                 tmpResult.invoiceNumber = invoiceNumber
-                theresults.Add(tmpResult)
+                results.Add(tmpResult)
             End If
 
         Next
 
-        Return theresults
+        Return results
     End Function
 
     Public Function getProcessingResultArray() As StatusResultType()

@@ -129,8 +129,8 @@ Public Class SzlaQueryInvoiceStatus
 
     Private Sub SetResponseObject()
         Dim ser As XmlSerializer = New XmlSerializer(GetType(QueryInvoiceStatusResponse))
-        Using xmldata As TextReader = New StringReader(Me.response)
-            InvoiceStatus = CType(ser.Deserialize(xmldata), QueryInvoiceStatusResponse)
+        Using reader As TextReader = New StringReader(Me.response)
+            InvoiceStatus = CType(ser.Deserialize(reader), QueryInvoiceStatusResponse)
         End Using
         ' The returned list is discarded here, so callers call getProcessingResult again to
         ' obtain it.
@@ -142,8 +142,8 @@ Public Class SzlaQueryInvoiceStatus
         ' Nothing.
         If errorresponse.ToLower().Contains("<?xml") Then
             Dim ser As XmlSerializer = New XmlSerializer(GetType(GeneralErrorResponse))
-            Using xmldata As TextReader = New StringReader(Me.errorresponse)
-                GeneralError = CType(ser.Deserialize(xmldata), GeneralErrorResponse)
+            Using reader As TextReader = New StringReader(Me.errorresponse)
+                GeneralError = CType(ser.Deserialize(reader), GeneralErrorResponse)
             End Using
         End If
     End Sub
@@ -172,12 +172,12 @@ Public Class SzlaQueryInvoiceStatus
     ''' Returns Nothing when the reply has no processing results. Otherwise every processing
     ''' result yields at least one row.
     ''' </summary>
-    Public Function getProcessingResult() As List(Of SzlaQueryInvoiceStatus.StatusResultType)
+    Public Function getProcessingResult() As List(Of StatusResultType)
         If InvoiceStatus.processingResults Is Nothing Then
             Return Nothing
         End If
-        Dim resultList As List(Of SzlaQueryInvoiceStatus.StatusResultType) = New List(Of SzlaQueryInvoiceStatus.StatusResultType)()
-        Dim item As SzlaQueryInvoiceStatus.StatusResultType
+        Dim resultList As List(Of StatusResultType) = New List(Of StatusResultType)()
+        Dim item As StatusResultType
 
         Dim invoicenumber As String
         Dim xmlRequest As String
@@ -208,7 +208,7 @@ Public Class SzlaQueryInvoiceStatus
             ' the same result are not listed.
             If prt.businessValidationMessages IsNot Nothing Then
                 For Each bv As BusinessValidationResultType In prt.businessValidationMessages
-                    item = New SzlaQueryInvoiceStatus.StatusResultType("BUSINESS")
+                    item = New StatusResultType("BUSINESS")
 
                     item.index = prt.index
                     item.invoiceStatus = prt.invoiceStatus
@@ -221,19 +221,19 @@ Public Class SzlaQueryInvoiceStatus
                     resultList.Add(item)
                 Next
             ElseIf prt.technicalValidationMessages IsNot Nothing Then
-                For Each bv As TechnicalValidationResultType In prt.technicalValidationMessages
-                    item = New SzlaQueryInvoiceStatus.StatusResultType("TECHNICAL")
+                For Each tv As TechnicalValidationResultType In prt.technicalValidationMessages
+                    item = New StatusResultType("TECHNICAL")
 
                     item.index = prt.index
                     item.invoiceStatus = prt.invoiceStatus
 
                     ' The technical code is shifted down by one to express it as a
                     ' BusinessResultCodeType, so this depends on the ordering of both enums.
-                    item.validationResultCode = CType(CInt(bv.validationResultCode) - 1, BusinessResultCodeType)
-                    item.validationResult = [Enum].GetName(GetType(BusinessResultCodeType), CInt(bv.validationResultCode) - 1)
+                    item.validationResultCode = CType(CInt(tv.validationResultCode) - 1, BusinessResultCodeType)
+                    item.validationResult = [Enum].GetName(GetType(BusinessResultCodeType), CInt(tv.validationResultCode) - 1)
 
-                    item.validationErrorCode = bv.validationErrorCode
-                    item.message = bv.message
+                    item.validationErrorCode = tv.validationErrorCode
+                    item.message = tv.message
                     item.invoiceNumber = invoicenumber
                     resultList.Add(item)
 
@@ -241,7 +241,7 @@ Public Class SzlaQueryInvoiceStatus
             Else
                 ' A result without any messages still yields one row, with no message type and
                 ' the code ERROR.
-                item = New SzlaQueryInvoiceStatus.StatusResultType(Nothing)
+                item = New StatusResultType(Nothing)
                 item.index = prt.index
                 item.invoiceStatus = prt.invoiceStatus
                 item.validationResultCode = BusinessResultCodeType.ERROR
@@ -461,8 +461,8 @@ Public Class SzlaQueryInvoiceRequest
 
     Private Sub SetResponseObject()
         Dim ser As XmlSerializer = New XmlSerializer(GetType(QueryInvoiceResponse))
-        Using xmldata As TextReader = New StringReader(Me.response)
-            QueryResponse = CType(ser.Deserialize(xmldata), QueryInvoiceResponse)
+        Using reader As TextReader = New StringReader(Me.response)
+            QueryResponse = CType(ser.Deserialize(reader), QueryInvoiceResponse)
         End Using
         queryResults = QueryResponse.queryResults
         If queryResults IsNot Nothing AndAlso queryResults.queryResult IsNot Nothing Then
@@ -474,13 +474,13 @@ Public Class SzlaQueryInvoiceRequest
         If errorresponse.ToLower().Contains("<?xml") Then
             If errorresponse.ToLower().Contains("<generalexception") Then
                 Dim ser As XmlSerializer = New XmlSerializer(GetType(GeneralExceptionResponse))
-                Using xmldata As TextReader = New StringReader(Me.errorresponse)
-                    GeneralExceptionError = CType(ser.Deserialize(xmldata), GeneralExceptionResponse)
+                Using reader As TextReader = New StringReader(Me.errorresponse)
+                    GeneralExceptionError = CType(ser.Deserialize(reader), GeneralExceptionResponse)
                 End Using
             Else
                 Dim ser As XmlSerializer = New XmlSerializer(GetType(GeneralErrorResponse))
-                Using xmldata As TextReader = New StringReader(Me.errorresponse)
-                    GeneralError = CType(ser.Deserialize(xmldata), GeneralErrorResponse)
+                Using reader As TextReader = New StringReader(Me.errorresponse)
+                    GeneralError = CType(ser.Deserialize(reader), GeneralErrorResponse)
                 End Using
             End If
         End If

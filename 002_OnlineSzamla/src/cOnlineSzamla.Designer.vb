@@ -686,7 +686,7 @@ Public Class Invoice
             invoiceLine.Item = lineAmountsNormal
             'kötelező vatPercentage beállítása invalid hiba miatt
             Dim vatrateType As New VatRateType With {.ItemElementName = ItemChoiceType1.vatPercentage, .Item = 0.27D}
-            CType(invoiceLine.Item, LineAmountsNormalType).lineVatRate = vatrateType
+            lineAmountsNormal.lineVatRate = vatrateType
             For Each dc As DataColumn In dr.Table.Columns
                 key = dc.ColumnName
                 If ISzotar.ContainsKey(key) AndAlso ISzotar(key).Contains(".line") Then
@@ -710,10 +710,10 @@ Public Class Invoice
             For Each dc As DataColumn In dr.Table.Columns
                 key = dc.ColumnName
                 If ISzotar.ContainsKey(key) AndAlso ISzotar(key).Contains(".summaryByVatRate") Then
-                    Dim FieldName As String = ISzotar(key).Substring(ISzotar(key).IndexOf(".summaryByVatRate") + 1)
-                    FieldName = FieldName.Substring(FieldName.IndexOf(".") + 1)
+                    Dim tagName As String = ISzotar(key).Substring(ISzotar(key).IndexOf(".summaryByVatRate") + 1)
+                    tagName = tagName.Substring(tagName.IndexOf(".") + 1)
                     
-                    SetObjProperty(summaryByVatrate, FieldName, dr(key))
+                    SetObjProperty(summaryByVatrate, tagName, dr(key))
                 End If
             Next
             summaryByVatrateList.Add(summaryByVatrate)
