@@ -63,8 +63,7 @@ Public Class AppSettings
         Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
             ' The standard values are Booleans, not strings. The grid passes each one through
             ' ConvertTo to get its "Igen" or "Nem" label.
-            Dim npIO() As Boolean = {True, False}
-            Return New TypeConverter.StandardValuesCollection(npIO)
+            Return New TypeConverter.StandardValuesCollection(New Boolean() {True, False})
         End Function
     End Class
 
@@ -109,8 +108,7 @@ Public Class AppSettings
         Public Overrides Function GetStandardValues(context As ITypeDescriptorContext) As TypeConverter.StandardValuesCollection
             ' Names are compared in lower case. Properties not listed get Nothing, meaning no
             ' list.
-            Dim tmpPropertyName As String = context.PropertyDescriptor.Name.ToLower()
-            Select Case tmpPropertyName
+            Select Case context.PropertyDescriptor.Name.ToLower()
                 Case "proxyused"
                     Return New TypeConverter.StandardValuesCollection(npProxy)
                 Case "npszamla"
@@ -191,8 +189,7 @@ Public Class AppSettings
                 End If
                 ' Proxy names are matched case-insensitively. Any other text, including "Nincs",
                 ' stores 0.
-                Dim tmpStr As String = value.ToString.ToLower
-                Select Case tmpStr
+                Select Case value.ToString.ToLower
                     Case "alapértelmezett"
                         Return 1
                     Case "dedikált"
@@ -259,7 +256,7 @@ Public Class AppSettings
     Protected mailCCfield As String = String.Empty
     Protected mailBCCfield As String = String.Empty
     Protected mailSubjectfield As String = String.Empty
-    Protected mailBodyfied As String = String.Empty
+    Protected mailBodyfield As String = String.Empty
 
     Protected smtpHostfield As String = String.Empty
     ''' <summary>
@@ -658,10 +655,10 @@ Public Class AppSettings
     EditorAttribute(GetType(System.ComponentModel.Design.MultilineStringEditor), GetType(System.Drawing.Design.UITypeEditor))> _
     Public Property mailBody As String
         Get
-            Return mailBodyfied
+            Return mailBodyfield
         End Get
         Set(ByVal value As String)
-            mailBodyfied = value
+            mailBodyfield = value
         End Set
     End Property
 
@@ -1067,11 +1064,11 @@ Public Class AppSettings
 
 
         ' Kimeneti fájl megnyitása olvasásra 
-        Using fs_2 As New System.IO.FileStream("C:\path\to.file", System.IO.FileMode.Open, System.IO.FileAccess.Read)
+        Using fsRead As New System.IO.FileStream("C:\path\to.file", System.IO.FileMode.Open, System.IO.FileAccess.Read)
             ' Hozzon létre egy kripto adatfolyam fájl adatfolyam használata 
 
             ' Deserializálása a kezdeti (végeredmény) xml visszafejtés 
-            Using csDES As New System.Security.Cryptography.CryptoStream(fs_2, DES.CreateDecryptor(encKey, encIV), System.Security.Cryptography.CryptoStreamMode.Read)
+            Using csDES As New System.Security.Cryptography.CryptoStream(fsRead, DES.CreateDecryptor(encKey, encIV), System.Security.Cryptography.CryptoStreamMode.Read)
 
                 Dim xsDES As New XmlSerializer(GetType(AppSettings))
                 Dim loadedSettings As AppSettings = CType(xsDES.Deserialize(csDES), AppSettings)

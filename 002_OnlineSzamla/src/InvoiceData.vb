@@ -39,8 +39,6 @@ Public Class InvoiceData
         snlist.Add(sn)
         iv.invoiceSummary.Items = snlist.ToArray
 
-        Dim ref As New InvoiceReferenceType
-        Dim linelist As New List(Of InvoiceLinesType)
         Dim ivlist As New List(Of InvoiceType)
         ivlist.Add(iv)
         invoiceMain = New InvoiceMainType
@@ -135,7 +133,7 @@ Public Class InvoiceData
                     ' array.
                     Dim path As String = ISzotar(key).Substring(ISzotar(key).IndexOf(".invoiceSummary") + 1)
                     path = path.Substring(path.IndexOf(".") + 1)
-                    SetObjProperty(DirectCast(invoiceMain.Items(0), InvoiceType).invoiceSummary, path.Replace("summaryNormal.", "Items(0)."), dr(key))
+                    SetObjProperty(iv.invoiceSummary, path.Replace("summaryNormal.", "Items(0)."), dr(key))
                 End If
 
             Next
@@ -143,12 +141,12 @@ Public Class InvoiceData
 
         Select Case operation
             Case ManageInvoiceOperationType.STORNO
-                DirectCast(invoiceMain.Items(0), InvoiceType).invoiceReference = New InvoiceReferenceType
+                iv.invoiceReference = New InvoiceReferenceType
                 ' Only STORNO gets a reference here, and the original number comes from column
                 ' cebizszam of the first header row.
-                DirectCast(invoiceMain.Items(0), InvoiceType).invoiceReference.originalInvoiceNumber = ds.Tables(0).Rows(0)("cebizszam")
-                DirectCast(invoiceMain.Items(0), InvoiceType).invoiceReference.modificationIndex = 3
-                DirectCast(invoiceMain.Items(0), InvoiceType).invoiceReference.modifyWithoutMaster = False
+                iv.invoiceReference.originalInvoiceNumber = ds.Tables(0).Rows(0)("cebizszam")
+                iv.invoiceReference.modificationIndex = 3
+                iv.invoiceReference.modifyWithoutMaster = False
 
 
         End Select
@@ -162,9 +160,7 @@ Public Class InvoiceData
 
             ' 0.27 applies when no column sets the rate. Mapped ".vatPercentage" paths are
             ' sent to ".Item" because the rate is a choice element.
-            Dim la As VatRateType = New VatRateType With {.ItemElementName = ItemChoiceType1.vatPercentage, .Item = 0.27D}
-
-            DirectCast(inl.Item, LineAmountsNormalType).lineVatRate = la 'sima szamla , normal tipusü osszegek
+            ila.lineVatRate = New VatRateType With {.ItemElementName = ItemChoiceType1.vatPercentage, .Item = 0.27D} 'sima szamla , normal tipusü osszegek
 
             For Each dc As DataColumn In dr.Table.Columns
                 Dim key As String = dc.ColumnName
@@ -200,36 +196,35 @@ Public Class InvoiceData
 
         ' When there are no line rows, invoiceLines is left unset.
         If lines.Count > 0 Then
-            invoiceMain.Items(0).invoiceLines = lines.ToArray
+            iv.invoiceLines = lines.ToArray
         End If
 
-        Dim svbys As List(Of SummaryByVatRateType) = New List(Of SummaryByVatRateType)
+        Dim summaryByVatRateList As List(Of SummaryByVatRateType) = New List(Of SummaryByVatRateType)
 
         'sum tetelek importja
         For Each dr As DataRow In ds.Tables(2).Rows
-            Dim sbv As SummaryByVatRateType = New SummaryByVatRateType
-            Dim svb = New VatRateType With {.ItemElementName = ItemChoiceType1.vatPercentage, .Item = 0.27D}
-            sbv.vatRate = svb
+            Dim summaryByVatRate As SummaryByVatRateType = New SummaryByVatRateType
+            summaryByVatRate.vatRate = New VatRateType With {.ItemElementName = ItemChoiceType1.vatPercentage, .Item = 0.27D}
             For Each dc As DataColumn In dr.Table.Columns
                 Dim key As String = dc.ColumnName
                 If ISzotar.ContainsKey(key) AndAlso ISzotar(key).Contains(".summaryByVatRate") Then
                     Dim path As String = ISzotar(key).Substring(ISzotar(key).IndexOf(".summaryByVatRate") + 1)
                     path = path.Substring(path.IndexOf(".") + 1)
-                    SetObjProperty(sbv, path.Replace(".vatPercentage", ".Item"), dr(key))
+                    SetObjProperty(summaryByVatRate, path.Replace(".vatPercentage", ".Item"), dr(key))
                 End If
             Next
-            If sbv.vatRate.Item = 0 Then
-                sbv.vatRate.ItemElementName = ItemChoiceType1.vatExemption
-                sbv.vatRate.Item = "Adómentes"
+            If summaryByVatRate.vatRate.Item = 0 Then
+                summaryByVatRate.vatRate.ItemElementName = ItemChoiceType1.vatExemption
+                summaryByVatRate.vatRate.Item = "Adómentes"
             Else
-                sbv.vatRate.ItemElementName = ItemChoiceType1.vatPercentage
+                summaryByVatRate.vatRate.ItemElementName = ItemChoiceType1.vatPercentage
             End If
 
-            svbys.Add(sbv)
+            summaryByVatRateList.Add(summaryByVatRate)
         Next
         ' Summary rows are attached only when Tables(2) has rows.
-        If svbys.Count > 0 Then
-            DirectCast(invoiceMain.Items(0).invoiceSummary.Items(0), SummaryNormalType).summaryByVatRate = svbys.ToArray
+        If summaryByVatRateList.Count > 0 Then
+            DirectCast(iv.invoiceSummary.Items(0), SummaryNormalType).summaryByVatRate = summaryByVatRateList.ToArray
         End If
 
 

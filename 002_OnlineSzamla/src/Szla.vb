@@ -188,16 +188,16 @@ Public Class Szla
             Return
         End If
         Dim type As Type = sender.GetType
-        Dim property1 As System.Reflection.PropertyInfo = type.GetProperty(e.PropertyName)
+        Dim prop As System.Reflection.PropertyInfo = type.GetProperty(e.PropertyName)
 
-        If property1 Is Nothing Then
+        If prop Is Nothing Then
             Return
         End If
 
-        Dim value = property1.GetValue(sender, Nothing)
+        Dim value = prop.GetValue(sender, Nothing)
         ' Properties of value type, such as decimal or enum amounts, box to a non-Nothing value,
         ' so their flag becomes True once set, even to 0.
-        SetClearSpecified(sender, type, If(value Is Nothing, False, True), e.PropertyName)
+        SetClearSpecified(sender, type, value IsNot Nothing, e.PropertyName)
 
     End Sub
 
@@ -206,8 +206,7 @@ Public Class Szla
     ''' property are left unchanged.
     ''' </summary>
     Private Sub SetClearSpecified(sender As Object, t As Type, needProperty As Boolean, propertyName As String)
-        Dim str As String = propertyName & "Specified"
-        Dim info As System.Reflection.PropertyInfo = t.GetProperty(str)
+        Dim info As System.Reflection.PropertyInfo = t.GetProperty(propertyName & "Specified")
 
         If (info IsNot Nothing) Then
             info.SetValue(sender, needProperty, Nothing)
