@@ -46,12 +46,12 @@ Public Class frmViewer
             TabPage1.Text = "XML szerkezet"
             Me.Cursor = Cursors.WaitCursor
             ' A path containing "ITreeView" is read as a saved tree file, not as an invoice. The
-            ' default names at 676 and 719 match this, so renaming those files changes which
-            ' loader runs.
+            ' default names in ToolStripButton2_Click and ToolStripButton3_Click match this, so
+            ' renaming those files changes which loader runs.
             If XMLFileName.ToString.Contains("ITreeView") Then
                 TreeView1.Nodes.Clear()
-                Dim treesert As New TreeViewSerializer
-                treesert.LoadXmlFileInTreeView(Me.TreeView1, XMLFileName)
+                Dim treeSerializer As New TreeViewSerializer
+                treeSerializer.LoadXmlFileInTreeView(Me.TreeView1, XMLFileName)
             Else
                 Dim xmlDoc As New Xml.XmlDocument
                 ' With no resolver, the document cannot pull in external DTDs or entities while it
@@ -62,8 +62,7 @@ Public Class frmViewer
                 TreeView1.Nodes.Clear()
 
                 TreeView1.Nodes.Add(New TreeNode(xmlDoc.DocumentElement.Name))
-                Dim tNode As TreeNode = New TreeNode
-                tNode = TreeView1.Nodes(0)
+                Dim tNode As TreeNode = TreeView1.Nodes(0)
                 addTreeNode(xmlDoc.DocumentElement, tNode)
             End If
             TreeView1.ExpandAll()
@@ -125,8 +124,8 @@ Public Class frmViewer
         If xmlnode.Name = "Invoice" Then
 
             ' A path that is already in the table is not added twice.
-            Dim x As Boolean = dt.AsEnumerable().Where(Function(c) c.Field(Of String)("QualifyedPath").Equals(nodepath)).Count > 0
-            If Not x Then
+            Dim exists As Boolean = dt.AsEnumerable().Where(Function(c) c.Field(Of String)("QualifyedPath").Equals(nodepath)).Count > 0
+            If Not exists Then
                 dt.Rows.Add(nodepath, "")
             Else
             End If
@@ -348,11 +347,9 @@ Public Class frmViewer
 
     Private Sub ProcessItemCollection(ByVal objs As XmlSchemaObjectCollection, ByVal treenode As TreeNode, Optional ByVal color As Color = Nothing)
         Dim enumobjs As XmlSchemaObjectEnumerator = objs.GetEnumerator
-        Dim obj As XmlSchemaObject
 
         While enumobjs.MoveNext
-            obj = enumobjs.Current
-            ProcessSchemaObject(obj, treenode, color)
+            ProcessSchemaObject(enumobjs.Current, treenode, color)
         End While
     End Sub
 
@@ -387,7 +384,7 @@ Public Class frmViewer
             Else
                 ' The facet class name is shortened, so XmlSchemaMaxLengthFacet becomes
                 ' "MaxLength".
-                s &= CType(obj, XmlSchemaFacet).GetType.Name.Replace("XmlSchema", "").Replace("Facet", "") & ":"
+                s &= obj.GetType.Name.Replace("XmlSchema", "").Replace("Facet", "") & ":"
                 s &= CType(obj, XmlSchemaFacet).Value.ToString & vbCrLf
             End If
         Next
@@ -570,8 +567,8 @@ Public Class frmViewer
             End If
 
             ' Repeated XML elements give the same path and yield one row.
-            Dim x As Boolean = dt.AsEnumerable().Where(Function(c) c.Field(Of String)("QualifyedPath").Equals(nodepath)).Count > 0
-            If Not x Then
+            Dim exists As Boolean = dt.AsEnumerable().Where(Function(c) c.Field(Of String)("QualifyedPath").Equals(nodepath)).Count > 0
+            If Not exists Then
                 dt.Rows.Add(nodepath, "")
             Else
             End If
