@@ -1,5 +1,5 @@
-' The library's service requests against the invoice service stand-in (stubs/NavService), run in this process
-' (issues 4 and 5); TestSetup.vb keeps the tests that share Utils' fields and the service address apart.
+' The library's service requests against the invoice service stand-in (stubs/NavService), run in this process;
+' TestSetup.vb keeps the tests that share Utils' fields and the service address apart.
 
 Public Class ServiceStandInTests
     Implements IDisposable
@@ -81,7 +81,7 @@ Public Class ServiceStandInTests
 
     ''' <summary>
     ''' One manageInvoice call with a fresh token (fetched first: a request signs with the time of the last
-    ''' request made); the transaction id, or Nothing with the error in the request.
+    ''' request made); the request, which holds the transaction id or the error.
     ''' </summary>
     Private Shared Function Manage(operation As ManageInvoiceOperationType, ParamArray invoices As String()) As SzlaManageInvoiceRequest
         Dim exchangeToken As String = Token()

@@ -3,7 +3,7 @@ Imports System.Security.Cryptography
 Imports System.Text
 
 ''' <summary>
-''' The settings file and the signed request header (issue: build, start, tests).
+''' The settings file and the signed request header.
 ''' </summary>
 Public Class SettingsAndSigningTests
 

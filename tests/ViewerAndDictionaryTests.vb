@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Drawing
 
 ''' <summary>
-''' frmViewer's jobs, the dictionary it makes from the shipped schema, and the invoices built through it (issue 6).
+''' frmViewer's jobs, the dictionary it makes from the shipped schema, and the invoices built through it.
 ''' </summary>
 Public Class ViewerAndDictionaryTests
 
@@ -207,7 +207,7 @@ Public Class ViewerAndDictionaryTests
     End Function
 
     <Fact>
-    Public Sub DictionaryWithFieldNamesSavedIsReadBackByDictnameAndByTheInvoice()
+    Public Sub DictionaryWithFieldNamesSavedIsReadBackByDictname()
         Dim file As String = SavedDictionary()
         Assert.True(IO.File.Exists(file.Replace(".xml", ".xsd")))
         Using form As New frmViewer
