@@ -124,17 +124,17 @@ Public Class ServiceStandInTests
         Assert.All(rows, Sub(r) Assert.Equal(InvoiceStatusType.DONE, r.invoiceStatus))
         Assert.Contains("<processingResult>", Status(transactionId).GetProcessingresultsXml())
 
-        Dim program As New SzlaQueryInvoiceStatus
-        program.SetTransactionID(transactionId)
-        program.returnOriginalRequest = True
-        program.Send(program.GenXML())
-        Assert.Equal({"SZ-1", "SZ-2"}, program.getProcessingResultArray().Select(Function(r) r.invoiceNumber))
-        Assert.Contains("2 DONE, 0 ABORTED", program.InvoiceStatus.result.message)
+        Dim statusQuery As New SzlaQueryInvoiceStatus
+        statusQuery.SetTransactionID(transactionId)
+        statusQuery.returnOriginalRequest = True
+        statusQuery.Send(statusQuery.GenXML())
+        Assert.Equal({"SZ-1", "SZ-2"}, statusQuery.getProcessingResultArray().Select(Function(r) r.invoiceNumber))
+        Assert.Contains("2 DONE, 0 ABORTED", statusQuery.InvoiceStatus.result.message)
         ' A reply with no processing results gives no rows.
         Dim pending As New SzlaQueryTransactionStatus With {.response = "<QueryTransactionStatusResponse xmlns=""http://schemas.nav.gov.hu/OSA/2.0/api""><result><funcCode>OK</funcCode></result></QueryTransactionStatusResponse>"}
         Assert.Empty(pending.getProcessingResultArray())
-        Dim pendingProgram As New SzlaQueryInvoiceStatus With {.response = "<QueryInvoiceStatusResponse xmlns=""http://schemas.nav.gov.hu/OSA/1.0/api""><result><funcCode>OK</funcCode></result></QueryInvoiceStatusResponse>"}
-        Assert.Empty(pendingProgram.getProcessingResultArray())
+        Dim pendingStatusQuery As New SzlaQueryInvoiceStatus With {.response = "<QueryInvoiceStatusResponse xmlns=""http://schemas.nav.gov.hu/OSA/1.0/api""><result><funcCode>OK</funcCode></result></QueryInvoiceStatusResponse>"}
+        Assert.Empty(pendingStatusQuery.getProcessingResultArray())
 
         ' A marker in the folder's name does not choose the operation of the files in it.
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & "_STORNO")
@@ -352,11 +352,11 @@ Public Class ServiceStandInTests
     Public Sub UnknownTransactionIdIsAnErrorOfBothStatusQueries()
         Dim query As SzlaQueryTransactionStatus = Status("NINCSILYEN")
         Assert.Equal("INVALID_TRANSACTION_ID", query.GeneralError.result.errorCode)
-        Dim program As New SzlaQueryInvoiceStatus
-        program.SetTransactionID("NINCSILYEN")
-        program.Send(program.GenXML())
-        Assert.Equal("INVALID_TRANSACTION_ID", program.GeneralError.result.errorCode)
-        Assert.Contains("NINCSILYEN", program.GeneralError.result.message)
+        Dim statusQuery As New SzlaQueryInvoiceStatus
+        statusQuery.SetTransactionID("NINCSILYEN")
+        statusQuery.Send(statusQuery.GenXML())
+        Assert.Equal("INVALID_TRANSACTION_ID", statusQuery.GeneralError.result.errorCode)
+        Assert.Contains("NINCSILYEN", statusQuery.GeneralError.result.message)
     End Sub
 
     <Fact>
